@@ -17,7 +17,7 @@ Imports Autodesk.Civil.DatabaseServices
 
 Imports System.Windows.Forms
 
-Public Class ISHCT_CivilFunctions
+Partial Public Class ISHCT_CivilFunctions
 
     ''' <summary>
     ''' Running label numbers per section index, shared by all calls. It is used by the N part of

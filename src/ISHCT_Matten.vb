@@ -1049,7 +1049,7 @@ Public Class ISHCT_Matten
 
     End Sub
 
-    Private Shared Function getAngBetweenTriangles(ByRef Edge As Civil.DatabaseServices.TinSurfaceEdge, ByRef TriangBase As Civil.DatabaseServices.TinSurfaceTriangle) As Double
+    Friend Shared Function getAngBetweenTriangles(ByRef Edge As Civil.DatabaseServices.TinSurfaceEdge, ByRef TriangBase As Civil.DatabaseServices.TinSurfaceTriangle) As Double
 
         Dim dblVecZ As Double = 0
 
@@ -1087,7 +1087,7 @@ Public Class ISHCT_Matten
 
     End Function
 
-    Private Shared Function getTriangleIntersectionPoint(ByRef Triang As Civil.DatabaseServices.TinSurfaceTriangle, ByRef Pnt As Geometry.Point3d, ByVal RayDirection As Double, ByVal Extend As Boolean) As Geometry.Point2d
+    Friend Shared Function getTriangleIntersectionPoint(ByRef Triang As Civil.DatabaseServices.TinSurfaceTriangle, ByRef Pnt As Geometry.Point3d, ByVal RayDirection As Double, ByVal Extend As Boolean) As Geometry.Point2d
 
         ' Point2d.Origin doubles as "no hit". Every caller tests the distance to the origin, so a
         ' real exit point exactly at the drawing origin reads as no hit.

@@ -53,7 +53,7 @@ Partial Public Class ISHCT_Matten2
         createCenterline3D_KD.Add(actPnt)
 
         Dim currentTriangle As TinSurfaceTriangle = Surf.FindTriangleAtXY(actPnt.X, actPnt.Y)
-        Dim InterPnt As Point2d = getTriangleIntersectionPoint(currentTriangle, actPnt, Angle, False)
+        Dim InterPnt As Point2d = ISHCT_Matten.getTriangleIntersectionPoint(currentTriangle, actPnt, Angle, False)
         ' An intersection result at the 2D origin is treated as "no crossing found" throughout
         ' this method.
         If InterPnt.GetDistanceTo(Point2d.Origin) > 0 Then
@@ -85,12 +85,12 @@ Partial Public Class ISHCT_Matten2
                         actLine.TransformBy(Matrix3d.Displacement(actPnt.GetVectorTo(Intersec3D)))
 
                         actPnt = Intersec3D
-                        InterPnt = getTriangleIntersectionPoint(currentTriangle, actPnt, Angle, False)
+                        InterPnt = ISHCT_Matten.getTriangleIntersectionPoint(currentTriangle, actPnt, Angle, False)
                         If InterPnt.GetDistanceTo(Point2d.Origin) > 0 Then
                             ' Tries the rotation about the crossed edge in both directions. The
                             ' first direction whose gradient matches is accepted, and setting _j
                             ' to 99 ends the For loop.
-                            Dim AngBetweenTriangles As Double = Math.PI - getAngBetweenTriangles(ActEdge, currentTriangle)
+                            Dim AngBetweenTriangles As Double = Math.PI - ISHCT_Matten.getAngBetweenTriangles(ActEdge, currentTriangle)
                             For _j As Integer = 0 To 1
                                 Dim RotMat As Matrix3d
                                 If _j = 0 Then
@@ -100,7 +100,7 @@ Partial Public Class ISHCT_Matten2
                                 End If
                                 Dim LineRotated As Line = actLine.Clone
                                 LineRotated.TransformBy(RotMat)
-                                InterPnt = getTriangleIntersectionPoint(currentTriangle, LineRotated.StartPoint, LineRotated.Angle, False)
+                                InterPnt = ISHCT_Matten.getTriangleIntersectionPoint(currentTriangle, LineRotated.StartPoint, LineRotated.Angle, False)
                                 If InterPnt.GetDistanceTo(Point2d.Origin) > 0 Then
                                     IntElev = Surf.FindElevationAtXY(InterPnt.X, InterPnt.Y)
                                     Intersec3D = New Point3d(InterPnt.X, InterPnt.Y, IntElev)
@@ -151,8 +151,8 @@ Partial Public Class ISHCT_Matten2
             If LengthMax > 0 AndAlso Math.Abs(LengthMax - LengthCalc) > ToleranceDist AndAlso LengthCalc > 0 Then
                 Do While Math.Abs(LengthMax - LengthCalc) > ToleranceDist
                     Dim RestLen As Double = Math.Abs(LengthMax - LengthCalc)
-                    Dim PreLastPnt As Point3d = createCenterline3D_KD(createCenterline3D_KD.Count - 2)
-                    Dim LastPnt As Point3d = createCenterline3D_KD(createCenterline3D_KD.Count - 1)
+                    Dim PreLastPnt As Point3d = createCenterline3D_KD.Item(createCenterline3D_KD.Count - 2)
+                    Dim LastPnt As Point3d = createCenterline3D_KD.Item(createCenterline3D_KD.Count - 1)
                     Dim VecCalc As Vector3d = PreLastPnt.GetVectorTo(LastPnt)
                     If VecCalc.Length < RestLen Then
                         createCenterline3D_KD.RemoveAt(createCenterline3D_KD.Count - 1)

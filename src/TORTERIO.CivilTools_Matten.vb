@@ -35,7 +35,7 @@ Partial Public Class ISHCT_Matten2
         Dim resPoly As Polyline3d = Nothing
         Dim boVali As Boolean = True
 
-        Dim dbCol As Point3dCollection = TORTERIO.ISHAT.ISHAT_AcadFunctions.ISHAT_getCurveSegmentationPoints(Curve, ToleranceSegChordHeight, ToleranceDist)
+        Dim dbCol As Point3dCollection = ISHAT_AcadFunctions.ISHAT_getCurveSegmentationPoints(Curve, ToleranceSegChordHeight, ToleranceDist)
         If Not dbCol Is Nothing Then
             ' This 3D polyline is temporary. It is added to model space for the projection and
             ' erased afterwards, which also happens when projection fails, because the overload
@@ -113,7 +113,7 @@ Partial Public Class ISHCT_Matten2
         End If
 
         ' insert drawing objects
-        Dim res As BlockReference = TORTERIO.ISHAT.ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, ModSp, blTabRec, Point3d.Origin, New Scale3d(1.0), 0.0)
+        Dim res As BlockReference = ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, ModSp, blTabRec, Point3d.Origin, New Scale3d(1.0), 0.0)
         ' The reference layer depends on the base item's material.
         res.LayerId = globalSettings.getLayerID_MattenBlock(AcadDocDB, TrAct, BaseItem.Material)
         ISHCT_Matten2.myBaseBlockInfo.addEEDSettingsBasic(AcadDocDB, TrAct)

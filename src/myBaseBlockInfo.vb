@@ -9,7 +9,7 @@ Imports TORTERIOAcadConn.Document
 
 Partial Public Class ISHCT_Matten2
 
-	Partial Public Class myBaseBlockInfo
+	Partial Friend Class myBaseBlockInfo
 
 #Region "Enumerator"
 		Enum enInsertOptions
@@ -40,12 +40,10 @@ Partial Public Class ISHCT_Matten2
 
 #Region "Non Static"
 
-		Public Property pBlRefID As ObjectId = Nothing
 		Public Property EasySurfaceHandle As System.Nullable(Of Int64) = Nothing
 		Public Property EasySurfaceReferences As System.Nullable(Of Int64)()
 		Public Property TargetBlkDwgName As String = Nothing
 		Public Property BaseSide As String = Nothing
-		Public Property DirectionType As String = Nothing
 		Public Property BaseBlkRefName As String = Nothing
 		''' <summary>
 		''' Nothing assigned to a Double gives 0.0, so BaseElevation, Tick and Ratio start at zero,

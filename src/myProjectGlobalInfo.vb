@@ -2,7 +2,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Imports Autodesk.AutoCAD.Geometry
 
 Partial Public Class ISHCT_Matten2
-	Partial Public Class myProjectGlobalInfo
+	Partial Friend Class myProjectGlobalInfo
 
 #Region "Properties"
 

@@ -1,0 +1,29 @@
+Imports HostStandIn
+
+''' <summary>Runs the plug-in in the host stand-in as the host program does, on a drawing given as text.</summary>
+Friend Module TestHost
+    Private pLoaded As Boolean
+
+    ''' <summary>Opens the drawing, loads the plug-in once, and feeds the editor the answer lines; returns the output writer.</summary>
+    Friend Function Open(drawingText As String, ParamArray answers As String()) As StringWriter
+        Dim path As String = IO.Path.GetTempFileName()
+        File.WriteAllText(path, drawingText)
+        Dim out As New StringWriter()
+        HostConsole.Output = out
+        HostConsole.Input = New StringReader(String.Join(vbLf, answers))
+        HostSession.OpenDocument(DrawingFile.Load(path), path)
+        Host.ConfirmMessageBoxes()
+        If Not pLoaded Then
+            Host.LoadPlugin(GetType(TORTERIO.TORTERIO_CivilTools_Load).Assembly)
+            pLoaded = True
+        End If
+        Return out
+    End Function
+
+    ''' <summary>The active drawing as the host writes it back.</summary>
+    Friend Function Saved() As String
+        Dim path As String = IO.Path.GetTempFileName()
+        DrawingFile.Save(HostSession.ActiveDocument.Database, path)
+        Return File.ReadAllText(path)
+    End Function
+End Module

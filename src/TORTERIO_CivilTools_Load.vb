@@ -346,6 +346,7 @@ Public Class TORTERIO_CivilTools_Load
                 Try
                     If pMattenUC Is Nothing OrElse pMattenUC.IsDisposed Then pMattenUC = New UC_CT_Matten
                     If pMattenSettingsUC Is Nothing OrElse pMattenSettingsUC.IsDisposed Then pMattenSettingsUC = New UC_CT_MattenGlobalSettings
+                    pMattenSettingsUC.PG_AppGlobal.SelectedObject = pMattenUC.globalSettings
 
                     ' An existing, undisposed palette set is reused and only shown again. A new
                     ' set is built only when none exists.

@@ -67,7 +67,22 @@ Namespace HostStandIn
             pConfirmTimer.Start()
         End Sub
 
+        ''' <summary>
+        ''' The host is a native program, so a plug-in sees no managed entry assembly (My.Application.Info
+        ''' then describes the plug-in). The session therefore runs in an application domain of its own.
+        ''' </summary>
         Public Function Main(args As String()) As Integer
+            Dim session As AppDomain = AppDomain.CreateDomain("Host", Nothing, AppDomain.CurrentDomain.SetupInformation)
+            session.SetData("args", args)
+            session.DoCallBack(AddressOf RunSession)
+            Return CInt(session.GetData("rc"))
+        End Function
+
+        Private Sub RunSession()
+            AppDomain.CurrentDomain.SetData("rc", Session(CType(AppDomain.CurrentDomain.GetData("args"), String())))
+        End Sub
+
+        Private Function Session(args As String()) As Integer
             If args.Length > 0 AndAlso args(0) = "--confirm" Then
                 ConfirmMessageBoxes()
                 args = args.Skip(1).ToArray()

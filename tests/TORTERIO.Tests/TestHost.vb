@@ -27,3 +27,15 @@ Friend Module TestHost
         Return File.ReadAllText(path)
     End Function
 End Module
+
+Friend Module DrawingText
+    ''' <summary>The line of a written-back drawing that holds the object with this handle, or Nothing.</summary>
+    Friend Function LineOf(drawing As String, handle As String) As String
+        Return drawing.Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault(Function(l) l.Contains(" handle=" & handle & " "))
+    End Function
+
+    ''' <summary>The lines of a written-back drawing that start with this keyword.</summary>
+    Friend Function LinesOf(drawing As String, keyword As String) As String()
+        Return drawing.Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith(keyword & " ")).ToArray()
+    End Function
+End Module

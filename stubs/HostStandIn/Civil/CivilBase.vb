@@ -12,10 +12,7 @@ Namespace Autodesk.Aec.DatabaseServices
         ' A new, non-database lightweight polyline through the same vertices (parameter = vertex index).
         Public ReadOnly Property BaseCurve As AcDb.Curve
             Get
-                Dim c As New AcDb.Polyline()
-                c.SetPts(Pts())
-                c.Closed = IsClosedPath
-                Return c
+                Return NewLike(Pts(), IsClosedPath)
             End Get
         End Property
 
@@ -40,6 +37,7 @@ Namespace HostStandIn
 
 End Namespace
 
+' Imported by src but unused (they hold no types, so the import only meets BC40056).
 Namespace Autodesk.Aec.PropertyData.DatabaseServices
 End Namespace
 
@@ -86,7 +84,7 @@ Namespace Autodesk.Civil.DatabaseServices
             Get
                 Return mName
             End Get
-            Set(value As String)
+            Friend Set(value As String)
                 mName = value
             End Set
         End Property
@@ -112,7 +110,7 @@ Namespace Autodesk.Civil.DatabaseServices
             Get
                 Return mName
             End Get
-            Set(value As String)
+            Friend Set(value As String)
                 mName = value
             End Set
         End Property

@@ -197,7 +197,8 @@ Namespace HostStandIn
                     If Math.Abs(xs(j) - xs(i)) < 0.000000001 AndAlso Math.Abs(ys(j) - ys(i)) < 0.000000001 Then dup = True : Exit For
                 Next
                 If dup Then Continue For
-                Dim bad = tris.Where(Function(t) inCircle(t, xs(i), ys(i))).ToList()
+                Dim px = xs(i), py = ys(i)
+                Dim bad = tris.Where(Function(t) inCircle(t, px, py)).ToList()
                 Dim edges As New List(Of Integer())
                 For Each t In bad
                     For e = 0 To 2

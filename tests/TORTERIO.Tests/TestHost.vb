@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports HostStandIn
 
 ''' <summary>Runs the plug-in in the host stand-in as the host program does, on a drawing given as text.</summary>
@@ -19,6 +20,28 @@ Friend Module TestHost
         End If
         Return out
     End Function
+
+    ''' <summary>
+    ''' Once the command's dialog of type T is shown, runs the action on it as a user would (fill the
+    ''' controls, click a button). A dialog still open 30 seconds later is closed, so a test cannot hang.
+    ''' </summary>
+    Friend Sub WhenShown(Of T As Form)(action As Action(Of T))
+        Dim done As Date = Date.MaxValue
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dlg As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                If dlg Is Nothing Then
+                    If done < Date.MaxValue Then timer.Dispose()
+                ElseIf done = Date.MaxValue Then
+                    done = Date.Now.AddSeconds(30)
+                    action(dlg)
+                ElseIf Date.Now > done Then
+                    dlg.Close()
+                End If
+            End Sub
+        timer.Start()
+    End Sub
 
     ''' <summary>The active drawing as the host writes it back.</summary>
     Friend Function Saved() As String

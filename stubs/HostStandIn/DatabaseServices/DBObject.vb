@@ -60,13 +60,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
-        ' Builds the COM view of an object; set by the part of the stand-in that holds the COM types.
-        Friend Shared ComView As Func(Of DBObject, Object)
-
         ' COM view of the object (classes with their own COM view override this).
         Public Overridable ReadOnly Property AcadObject As Object
             Get
-                Return If(ComView Is Nothing, Nothing, ComView(Me))
+                Return If(TypeOf Me Is Entity, New HostStandIn.ComEntity(CType(Me, Entity)), Nothing)
             End Get
         End Property
 

@@ -519,7 +519,7 @@ Public Class TORTERIO_CivilTools_Load
 
             If pCurrentRegisteredCompanyU = "DALVITIX" OrElse pCurrentRegisteredCompanyU Like "TORTERIO_*" Then
                 Try
-                    ISHCT_Matten.ISHCT_MattenAchse()
+                    strErrors = ISHCT_Matten.ISHCT_MattenAchse()
                 Catch ex As System.Exception
                     strErrors = ex.Message
                 End Try
@@ -544,7 +544,7 @@ Public Class TORTERIO_CivilTools_Load
 
             If pCurrentRegisteredCompanyU = "DALVITIX" OrElse pCurrentRegisteredCompanyU Like "TORTERIO_*" Then
                 Try
-                    ISHCT_Matten.ISHCT_SetBlock()
+                    strErrors = ISHCT_Matten.ISHCT_SetBlock()
                 Catch ex As System.Exception
                     strErrors = ex.Message
                 End Try

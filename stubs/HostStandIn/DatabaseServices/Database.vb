@@ -361,6 +361,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
+            ' A vertex appended to a 3D polyline lives in its polyline's vertex list.
+            If TypeOf obj Is PolylineVertex3d Then Return
             If obj.mDb Is Nothing Then Throw New InvalidOperationException("eNotInDatabase: append the object first")
             If add Then RecordAdded(obj)
         End Sub

@@ -520,9 +520,9 @@ Namespace HostStandIn
         End Function
 
         Friend Function DefaultPick(ent As Entity) As Point3d
-            If TypeOf ent Is Curve Then Return DirectCast(ent, Curve).StartPoint
+            If TypeOf ent Is Curve AndAlso DirectCast(ent, Curve).Pts().Count > 0 Then Return DirectCast(ent, Curve).StartPoint
             If TypeOf ent Is BlockReference Then Return DirectCast(ent, BlockReference).Position
-            Return Point3d.Origin
+            Return ent.ExtentPoints().DefaultIfEmpty(Point3d.Origin).First()
         End Function
 
         ' "x,y[,z]" in invariant culture.

@@ -252,31 +252,64 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
         End Sub
     End Class
 
-    ' Label style whose text contents are a PropertyMText (the only holder of one in this stand-in).
+    ' Label style: a name and its text components (one for each text= field, in order).
     <DwgKind("LABELSTYLE", DxfName:="AECC_LABEL_STYLE")>
     Public NotInheritable Class LabelStyle
         Inherits DBObject
 
-        Private mText As String = ""
+        Private mTexts As New List(Of String)
 
         Friend Sub New()
         End Sub
 
-        Public ReadOnly Property Contents As PropertyMText
+        Public ReadOnly Property TextComponents As LabelStyleTextComponentCollection
             Get
-                Return New PropertyMText(Function() mText, Sub(v) mText = v)
+                Return New LabelStyleTextComponentCollection(Enumerable.Range(0, mTexts.Count).Select(Function(i) New LabelStyleTextComponent(mTexts, i)).ToList())
             End Get
         End Property
 
         Protected Friend Overrides Sub WriteTo(r As DwgRecord)
             MyBase.WriteTo(r)
-            r.Put("text", mText)
+            For Each t In mTexts
+                r.Put("text", t)
+            Next
         End Sub
 
         Protected Friend Overrides Sub ReadFrom(r As DwgRecord)
             MyBase.ReadFrom(r)
-            mText = r.Str("text")
+            mTexts = r.All("text")
         End Sub
+    End Class
+
+    Public NotInheritable Class LabelStyleTextComponentCollection
+        Implements IEnumerable
+
+        Private ReadOnly mItems As List(Of LabelStyleTextComponent)
+
+        Friend Sub New(items As List(Of LabelStyleTextComponent))
+            mItems = items
+        End Sub
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return mItems.GetEnumerator()
+        End Function
+    End Class
+
+    ' One text of a label style; its Contents read and write the style's stored text.
+    Public NotInheritable Class LabelStyleTextComponent
+        Private ReadOnly mTexts As List(Of String)
+        Private ReadOnly mIndex As Integer
+
+        Friend Sub New(texts As List(Of String), index As Integer)
+            mTexts = texts
+            mIndex = index
+        End Sub
+
+        Public ReadOnly Property Contents As PropertyMText
+            Get
+                Return New PropertyMText(Function() mTexts(mIndex), Sub(v) mTexts(mIndex) = v)
+            End Get
+        End Property
     End Class
 
 End Namespace

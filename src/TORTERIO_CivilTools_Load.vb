@@ -519,7 +519,7 @@ Public Class TORTERIO_CivilTools_Load
 
             If pCurrentRegisteredCompanyU = "DALVITIX" OrElse pCurrentRegisteredCompanyU Like "TORTERIO_*" Then
                 Try
-                    ISHCT_Matten.ISHCT_MattenAchse()
+                    strErrors = ISHCT_Matten.ISHCT_MattenAchse()
                 Catch ex As System.Exception
                     strErrors = ex.Message
                 End Try
@@ -544,7 +544,7 @@ Public Class TORTERIO_CivilTools_Load
 
             If pCurrentRegisteredCompanyU = "DALVITIX" OrElse pCurrentRegisteredCompanyU Like "TORTERIO_*" Then
                 Try
-                    ISHCT_Matten.ISHCT_SetBlock()
+                    strErrors = ISHCT_Matten.ISHCT_SetBlock()
                 Catch ex As System.Exception
                     strErrors = ex.Message
                 End Try
@@ -765,56 +765,55 @@ Public Class TORTERIO_CivilTools_Load
             End If
         End Sub
 
-        ''' <summary>
-        ''' What ANTEST_ISHCT_GetTextPos runs once the licence check has passed.
-        ''' </summary>
+        ''' <summary>What ANTEST_ISHCT_GetTextPos runs once the licence check has passed.</summary>
         Private Shared Sub runGetTextPos()
-            Dim acDoc As Document = ISHAT_getActiveAcadDoc()
-            Dim aclock As DocumentLock = Nothing
-            Dim actrx As Transaction = Nothing
-            Try
+                Dim acDoc As Document = ISHAT_getActiveAcadDoc()
+                Dim aclock As DocumentLock = Nothing
+                Dim actrx As Transaction = Nothing
+                Try
 
-                aclock = acDoc.LockDocument
-                actrx = acDoc.Database.TransactionManager.StartTransaction
+                    aclock = acDoc.LockDocument
+                    actrx = acDoc.Database.TransactionManager.StartTransaction
 
-                Dim selResult As PromptEntityResult = acDoc.Editor.GetEntity("Select object: ")
+                    Dim selResult As PromptEntityResult = acDoc.Editor.GetEntity("Select object: ")
 
-                If selResult IsNot Nothing AndAlso selResult.Status = PromptStatus.OK Then
-                    'select an Object
-                    Dim oAcObj As DBObject = actrx.GetObject(selResult.ObjectId, OpenMode.ForRead)
-                    Dim oObj As Autodesk.Civil.DatabaseServices.CogoPoint = TryCast(oAcObj, Autodesk.Civil.DatabaseServices.CogoPoint)
-                    If (oObj IsNot Nothing) Then
-                        ' LabelLocation can only be set on an object opened for write.
-                        If Not oObj.IsWriteEnabled Then oObj.UpgradeOpen()
+                    If selResult IsNot Nothing AndAlso selResult.Status = PromptStatus.OK Then
+                        'select an Object
+                        Dim oAcObj As DBObject = actrx.GetObject(selResult.ObjectId, OpenMode.ForRead)
+                        Dim oObj As Autodesk.Civil.DatabaseServices.CogoPoint = TryCast(oAcObj, Autodesk.Civil.DatabaseServices.CogoPoint)
+                        If (oObj IsNot Nothing) Then
+                            ' LabelLocation can only be set on an object opened for write.
+                            If Not oObj.IsWriteEnabled Then oObj.UpgradeOpen()
 
-                        ' Moves the label by one drawing unit down and to the left and keeps
-                        ' its Z value.
-                        oObj.LabelLocation = New Point3d(oObj.LabelLocation.X - 1,
-                                                         oObj.LabelLocation.Y - 1,
-                                                         oObj.LabelLocation.Z)
+                            ' Moves the label by one drawing unit down and to the left and keeps
+                            ' its Z value.
+                            oObj.LabelLocation = New Point3d(oObj.LabelLocation.X - 1,
+                                                             oObj.LabelLocation.Y - 1,
+                                                             oObj.LabelLocation.Z)
 
-                        Debug.Print("")
+                            Debug.Print("")
+                        Else
+
+                        End If
                     Else
 
                     End If
-                Else
 
-                End If
+                    ' Commit also runs when nothing was selected, which ends the transaction.
+                    actrx.Commit()
+                Catch ex As System.Exception
 
-                ' Commit also runs when nothing was selected, which ends the transaction.
-                actrx.Commit()
-            Catch ex As System.Exception
+                Finally
+                    If actrx IsNot Nothing Then
+                        actrx.Dispose()
+                        actrx = Nothing
+                    End If
+                    If aclock IsNot Nothing Then
+                        aclock.Dispose()
+                        aclock = Nothing
+                    End If
+                End Try
 
-            Finally
-                If actrx IsNot Nothing Then
-                    actrx.Dispose()
-                    actrx = Nothing
-                End If
-                If aclock IsNot Nothing Then
-                    aclock.Dispose()
-                    aclock = Nothing
-                End If
-            End Try
         End Sub
 
 
@@ -829,97 +828,95 @@ Public Class TORTERIO_CivilTools_Load
             End If
         End Sub
 
-        ''' <summary>
-        ''' What ANTEST_ISHCT_DecCharToComma runs once the licence check has passed.
-        ''' </summary>
+        ''' <summary>What ANTEST_ISHCT_DecCharToComma runs once the licence check has passed.</summary>
         Private Shared Sub runDecCharToComma()
-            Dim acDoc As Document = ISHAT_getActiveAcadDoc()
-            Dim aclock As DocumentLock = Nothing
-            Dim actrx As Transaction = Nothing
-            Dim modCount As Int64 = 0
-            Try
+                Dim acDoc As Document = ISHAT_getActiveAcadDoc()
+                Dim aclock As DocumentLock = Nothing
+                Dim actrx As Transaction = Nothing
+                Dim modCount As Int64 = 0
+                Try
 
-                aclock = acDoc.LockDocument
-                actrx = acDoc.Database.TransactionManager.StartTransaction
+                    aclock = acDoc.LockDocument
+                    actrx = acDoc.Database.TransactionManager.StartTransaction
 
-                createXDataApp(acDoc.Database, actrx)
+                    createXDataApp(acDoc.Database, actrx)
 
-                Dim handSeedLastPrev As New SortedList(Of String, String)
-                Dim i As Int64 = 1
-                ' Handseed is the next handle the database will hand out, so every existing
-                ' object has a handle below it. The scan therefore grows with the drawing's
-                ' handle count, not its object count.
-                Dim il As Int64 = acDoc.Database.Handseed.Value
-                While i <= il
-                    Dim hhandle As New Autodesk.AutoCAD.DatabaseServices.Handle(i)
-                    Dim haID As ObjectId = ObjectId.Null
+                    Dim handSeedLastPrev As New SortedList(Of String, String)
+                    Dim i As Int64 = 1
+                    ' Handseed is the next handle the database will hand out, so every existing
+                    ' object has a handle below it. The scan therefore grows with the drawing's
+                    ' handle count, not its object count.
+                    Dim il As Int64 = acDoc.Database.Handseed.Value
+                    While i <= il
+                        Dim hhandle As New Autodesk.AutoCAD.DatabaseServices.Handle(i)
+                        Dim haID As ObjectId = ObjectId.Null
 
-                    ' Gaps left by purged or never-used handles make TryGetObjectId return
-                    ' False. Those handles are simply skipped.
-                    If acDoc.Database.TryGetObjectId(hhandle, haID) Then
-                        If haID.IsValid AndAlso Not haID.IsErased Then
-                            Dim bSaveRequired As Boolean = False
-                            ' DxfName is upper-cased because Like is case-sensitive under the
-                            ' default Option Compare Binary.
-                            Dim haType As String = haID.ObjectClass.DxfName.ToUpper
-                            If haType = "AECC_LABEL_TEXT_STYLE" Then
-                                Debug.Print("")
-                            ElseIf haType Like "*PROFILEVIEW*" OrElse haType Like "*PROFILE_VIEW*" Then
-                                Debug.Print("")
-                            ElseIf haType Like "AEC*TABLE*STYLE" Then
-                                Debug.Print("")
-                            End If
+                        ' Gaps left by purged or never-used handles make TryGetObjectId return
+                        ' False. Those handles are simply skipped.
+                        If acDoc.Database.TryGetObjectId(hhandle, haID) Then
+                            If haID.IsValid AndAlso Not haID.IsErased Then
+                                Dim bSaveRequired As Boolean = False
+                                ' DxfName is upper-cased because Like is case-sensitive under the
+                                ' default Option Compare Binary.
+                                Dim haType As String = haID.ObjectClass.DxfName.ToUpper
+                                If haType = "AECC_LABEL_TEXT_STYLE" Then
+                                    Debug.Print("")
+                                ElseIf haType Like "*PROFILEVIEW*" OrElse haType Like "*PROFILE_VIEW*" Then
+                                    Debug.Print("")
+                                ElseIf haType Like "AEC*TABLE*STYLE" Then
+                                    Debug.Print("")
+                                End If
 
-                            If haType Like "AEC*STYLE*" Then
-                                ' The object is opened for write before conversion, because
-                                ' convertItem sets properties in place.
-                                Dim haLayObj As DBObject = actrx.GetObject(haID, OpenMode.ForWrite)
+                                If haType Like "AEC*STYLE*" Then
+                                    ' The object is opened for write before conversion, because
+                                    ' convertItem sets properties in place.
+                                    Dim haLayObj As DBObject = actrx.GetObject(haID, OpenMode.ForWrite)
 
-                                Dim convertCount As Integer = convertItem(haLayObj)
-                                If convertCount > 0 Then
-                                    bSaveRequired = True
-                                    modCount += convertCount
+                                    Dim convertCount As Integer = convertItem(haLayObj)
+                                    If convertCount > 0 Then
+                                        bSaveRequired = True
+                                        modCount += convertCount
+                                    End If
+                                End If
+
+                                'anpassen
+                                If bSaveRequired Then
+                                    ' Reopening the same id in the same transaction returns the
+                                    ' object already opened above, so the mark lands on the
+                                    ' converted instance.
+                                    Dim haLayObj As DBObject = actrx.GetObject(haID, OpenMode.ForWrite)
+                                    markStyleWithTORTERIO(haLayObj)
                                 End If
                             End If
-
-                            'anpassen
-                            If bSaveRequired Then
-                                ' Reopening the same id in the same transaction returns the
-                                ' object already opened above, so the mark lands on the
-                                ' converted instance.
-                                Dim haLayObj As DBObject = actrx.GetObject(haID, OpenMode.ForWrite)
-                                markStyleWithTORTERIO(haLayObj)
-                            End If
                         End If
+
+                        i += 1
+                        ' Progress is written every 2000 handles. This counts scanned handles, not
+                        ' objects.
+                        If i Mod 2000 = 0 Then
+                            ISHAT_SendMessage(vbCr & "Objects scanned: " & i.ToString & " / modified: " & modCount.ToString, False)
+                        End If
+                    End While
+
+                    ' A single transaction covers the whole drawing. If anything throws before
+                    ' Commit, Dispose in Finally aborts it and every change is discarded.
+                    actrx.Commit()
+                Catch ex As System.Exception
+
+                Finally
+                    If actrx IsNot Nothing Then
+                        actrx.Dispose()
+                        actrx = Nothing
                     End If
-
-                    i += 1
-                    ' Progress is written every 2000 handles. This counts scanned handles, not
-                    ' objects.
-                    If i Mod 2000 = 0 Then
-                        ISHAT_SendMessage(vbCr & "Objects scanned: " & i.ToString & " / modified: " & modCount.ToString, False)
+                    If aclock IsNot Nothing Then
+                        aclock.Dispose()
+                        aclock = Nothing
                     End If
-                End While
+                End Try
 
-                ' A single transaction covers the whole drawing. If anything throws before
-                ' Commit, Dispose in Finally aborts it and every change is discarded.
-                actrx.Commit()
-            Catch ex As System.Exception
-
-            Finally
-                If actrx IsNot Nothing Then
-                    actrx.Dispose()
-                    actrx = Nothing
-                End If
-                If aclock IsNot Nothing Then
-                    aclock.Dispose()
-                    aclock = Nothing
-                End If
-            End Try
-
-            MsgBox("Objects modified: " & modCount.ToString &
-                   vbNewLine & vbNewLine &
-                   "Please save and close the dwg-file and open it again to update the display", MsgBoxStyle.ApplicationModal)
+                MsgBox("Objects modified: " & modCount.ToString &
+                       vbNewLine & vbNewLine &
+                       "Please save and close the dwg-file and open it again to update the display", MsgBoxStyle.ApplicationModal)
         End Sub
 
 
@@ -934,99 +931,97 @@ Public Class TORTERIO_CivilTools_Load
             End If
         End Sub
 
-        ''' <summary>
-        ''' What ANTEST_ISHCT_DecCharToComma_FindModifications runs once the licence check has passed.
-        ''' </summary>
+        ''' <summary>What ANTEST_ISHCT_DecCharToComma_FindModifications runs once the licence check has passed.</summary>
         Private Shared Sub runDecCharToComma_FindModifications()
-            Dim acDoc As Document = ISHAT_getActiveAcadDoc()
-            Dim aclock As DocumentLock = Nothing
-            Dim actrx As Transaction = Nothing
-            Dim scanCount As Int64 = 0
-            Dim modCount As Int64 = 0
-            Dim dctList As New SortedList(Of String, Integer)
-            Try
+                Dim acDoc As Document = ISHAT_getActiveAcadDoc()
+                Dim aclock As DocumentLock = Nothing
+                Dim actrx As Transaction = Nothing
+                Dim scanCount As Int64 = 0
+                Dim modCount As Int64 = 0
+                Dim dctList As New SortedList(Of String, Integer)
+                Try
 
-                aclock = acDoc.LockDocument
-                actrx = acDoc.Database.TransactionManager.StartTransaction
+                    aclock = acDoc.LockDocument
+                    actrx = acDoc.Database.TransactionManager.StartTransaction
 
-                createXDataApp(acDoc.Database, actrx)
+                    createXDataApp(acDoc.Database, actrx)
 
-                Dim il As Int64 = acDoc.Database.Handseed.Value
+                    Dim il As Int64 = acDoc.Database.Handseed.Value
 
-                ' Handle 0 is the null handle and never resolves, so including it only costs
-                ' one lookup.
-                For i = 0 To il
-                    Dim hhandle As New Autodesk.AutoCAD.DatabaseServices.Handle(i)
-                    Dim haID As ObjectId = ObjectId.Null
+                    ' Handle 0 is the null handle and never resolves, so including it only costs
+                    ' one lookup.
+                    For i = 0 To il
+                        Dim hhandle As New Autodesk.AutoCAD.DatabaseServices.Handle(i)
+                        Dim haID As ObjectId = ObjectId.Null
 
-                    If acDoc.Database.TryGetObjectId(hhandle, haID) Then
-                        If haID.IsValid AndAlso Not haID.IsErased Then
-                            Dim bHandEnty As Boolean = False
-                            Dim haType As String = haID.ObjectClass.DxfName.ToUpper
+                        If acDoc.Database.TryGetObjectId(hhandle, haID) Then
+                            If haID.IsValid AndAlso Not haID.IsErased Then
+                                Dim bHandEnty As Boolean = False
+                                Dim haType As String = haID.ObjectClass.DxfName.ToUpper
 
-                            If haType Like "AEC*" Then
-                                Dim haLayObj As DBObject = actrx.GetObject(haID, OpenMode.ForRead)
-                                ' Only objects that carry some XData can hold a mark. Others
-                                ' are skipped without reading.
-                                If haLayObj.XData Is Nothing Then
+                                If haType Like "AEC*" Then
+                                    Dim haLayObj As DBObject = actrx.GetObject(haID, OpenMode.ForRead)
+                                    ' Only objects that carry some XData can hold a mark. Others
+                                    ' are skipped without reading.
+                                    If haLayObj.XData Is Nothing Then
 
-                                Else
-                                    Dim aName As String = CType(haLayObj, Autodesk.Civil.DatabaseServices.DBObject).Name
+                                    Else
+                                        Dim aName As String = CType(haLayObj, Autodesk.Civil.DatabaseServices.DBObject).Name
 
-                                    Dim erb As ResultBuffer = haLayObj.GetXDataForApplication(RegAppTableName.Replace("x", ""))
-                                    ' Returns the decrypted "user|||domain" text, or "" when
-                                    ' the object has no mark from this application.
-                                    Dim torteRioMod = markStyleWithTORTERIO_READ(erb)
-                                    If Not String.IsNullOrEmpty(torteRioMod) Then
-                                        ' The key is "name|||DXF type|||user|||domain|||".
-                                        ' Equal keys are counted together, and SortedList
-                                        ' orders the report by style name.
-                                        Dim torteRioModAsString As String = aName & "|||" & haType & "|||" & torteRioMod & "|||"
-                                        If dctList.ContainsKey(torteRioModAsString) Then
-                                            dctList(torteRioModAsString) += 1
-                                        Else
-                                            dctList.Add(torteRioModAsString, 1)
+                                        Dim erb As ResultBuffer = haLayObj.GetXDataForApplication(RegAppTableName.Replace("x", ""))
+                                        ' Returns the decrypted "user|||domain" text, or "" when
+                                        ' the object has no mark from this application.
+                                        Dim torteRioMod = markStyleWithTORTERIO_READ(erb)
+                                        If Not String.IsNullOrEmpty(torteRioMod) Then
+                                            ' The key is "name|||DXF type|||user|||domain|||".
+                                            ' Equal keys are counted together, and SortedList
+                                            ' orders the report by style name.
+                                            Dim torteRioModAsString As String = aName & "|||" & haType & "|||" & torteRioMod & "|||"
+                                            If dctList.ContainsKey(torteRioModAsString) Then
+                                                dctList(torteRioModAsString) += 1
+                                            Else
+                                                dctList.Add(torteRioModAsString, 1)
+                                            End If
+                                            modCount += 1
                                         End If
-                                        modCount += 1
                                     End If
                                 End If
                             End If
                         End If
-                    End If
 
-                    scanCount += 1
-                    ' Progress is written every 100000 handles, because this loop only reads.
-                    If scanCount Mod 100000 = 0 Then
-                        ISHAT_SendMessage(vbCr & "Objects scanned: " & scanCount.ToString, False)
+                        scanCount += 1
+                        ' Progress is written every 100000 handles, because this loop only reads.
+                        If scanCount Mod 100000 = 0 Then
+                            ISHAT_SendMessage(vbCr & "Objects scanned: " & scanCount.ToString, False)
+                        End If
+                    Next
+
+                    actrx.Commit()
+                Catch ex As System.Exception
+
+                Finally
+                    If actrx IsNot Nothing Then
+                        actrx.Dispose()
+                        actrx = Nothing
                     End If
+                    If aclock IsNot Nothing Then
+                        aclock.Dispose()
+                        aclock = Nothing
+                    End If
+                End Try
+
+                ' The file name is unique per run and is written even when the scan stopped early.
+                ' It then reflects only the keys collected so far.
+                Dim resFile = System.IO.Path.GetTempPath() & Guid.NewGuid.ToString & ".txt"
+                Dim resContent As String = ""
+                For Each itm As KeyValuePair(Of String, Integer) In dctList
+                    ' The count is right-aligned in 10 characters: Space(12) & "7" keeps its last
+                    ' 10 characters, nine spaces and "7".
+                    resContent &= Strings.Right(Space(12) & itm.Value.ToString, 10) & "..." & itm.Key & vbNewLine
                 Next
+                IO.File.WriteAllText(resFile, resContent)
 
-                actrx.Commit()
-            Catch ex As System.Exception
-
-            Finally
-                If actrx IsNot Nothing Then
-                    actrx.Dispose()
-                    actrx = Nothing
-                End If
-                If aclock IsNot Nothing Then
-                    aclock.Dispose()
-                    aclock = Nothing
-                End If
-            End Try
-
-            ' The file name is unique per run and is written even when the scan stopped early.
-            ' It then reflects only the keys collected so far.
-            Dim resFile = System.IO.Path.GetTempPath() & Guid.NewGuid.ToString & ".txt"
-            Dim resContent As String = ""
-            For Each itm As KeyValuePair(Of String, Integer) In dctList
-                ' The count is right-aligned in 10 characters: Space(12) & "7" keeps its last
-                ' 10 characters, nine spaces and "7".
-                resContent &= Strings.Right(Space(12) & itm.Value.ToString, 10) & "..." & itm.Key & vbNewLine
-            Next
-            IO.File.WriteAllText(resFile, resContent)
-
-            MsgBox("Objects scanned: " & scanCount.ToString & " / Modifications found: " & modCount.ToString & vbNewLine & "Result: " & resFile, MsgBoxStyle.ApplicationModal)
+                MsgBox("Objects scanned: " & scanCount.ToString & " / Modifications found: " & modCount.ToString & vbNewLine & "Result: " & resFile, MsgBoxStyle.ApplicationModal)
         End Sub
 
         ''' <summary>

@@ -759,6 +759,14 @@ Public Class TORTERIO_CivilTools_Load
             ' ANTEST commands are limited to customer names matching "TORTERIO_*". The Matten
             ' customer is not included.
             If pCurrentRegisteredCompanyU Like "TORTERIO_*" Then
+                runGetTextPos()
+            Else
+                MsgBox("Nicht registriertes Command" & vbCrLf & strErrors, MsgBoxStyle.Critical)
+            End If
+        End Sub
+
+        ''' <summary>What ANTEST_ISHCT_GetTextPos runs once the licence check has passed.</summary>
+        Private Shared Sub runGetTextPos()
                 Dim acDoc As Document = ISHAT_getActiveAcadDoc()
                 Dim aclock As DocumentLock = Nothing
                 Dim actrx As Transaction = Nothing
@@ -806,9 +814,6 @@ Public Class TORTERIO_CivilTools_Load
                     End If
                 End Try
 
-            Else
-                MsgBox("Nicht registriertes Command" & vbCrLf & strErrors, MsgBoxStyle.Critical)
-            End If
         End Sub
 
 
@@ -817,6 +822,14 @@ Public Class TORTERIO_CivilTools_Load
             Dim strErrors As String = ""
 
             If pCurrentRegisteredCompanyU Like "TORTERIO_*" Then
+                runDecCharToComma()
+            Else
+                MsgBox("Nicht registriertes Command" & vbCrLf & strErrors, MsgBoxStyle.Critical)
+            End If
+        End Sub
+
+        ''' <summary>What ANTEST_ISHCT_DecCharToComma runs once the licence check has passed.</summary>
+        Private Shared Sub runDecCharToComma()
                 Dim acDoc As Document = ISHAT_getActiveAcadDoc()
                 Dim aclock As DocumentLock = Nothing
                 Dim actrx As Transaction = Nothing
@@ -904,9 +917,6 @@ Public Class TORTERIO_CivilTools_Load
                 MsgBox("Objects modified: " & modCount.ToString &
                        vbNewLine & vbNewLine &
                        "Please save and close the dwg-file and open it again to update the display", MsgBoxStyle.ApplicationModal)
-            Else
-                MsgBox("Nicht registriertes Command" & vbCrLf & strErrors, MsgBoxStyle.Critical)
-            End If
         End Sub
 
 
@@ -915,6 +925,14 @@ Public Class TORTERIO_CivilTools_Load
             Dim strErrors As String = ""
 
             If pCurrentRegisteredCompanyU Like "TORTERIO_*" Then
+                runDecCharToComma_FindModifications()
+            Else
+                MsgBox("Nicht registriertes Command" & vbCrLf & strErrors, MsgBoxStyle.Critical)
+            End If
+        End Sub
+
+        ''' <summary>What ANTEST_ISHCT_DecCharToComma_FindModifications runs once the licence check has passed.</summary>
+        Private Shared Sub runDecCharToComma_FindModifications()
                 Dim acDoc As Document = ISHAT_getActiveAcadDoc()
                 Dim aclock As DocumentLock = Nothing
                 Dim actrx As Transaction = Nothing
@@ -1004,9 +1022,6 @@ Public Class TORTERIO_CivilTools_Load
                 IO.File.WriteAllText(resFile, resContent)
 
                 MsgBox("Objects scanned: " & scanCount.ToString & " / Modifications found: " & modCount.ToString & vbNewLine & "Result: " & resFile, MsgBoxStyle.ApplicationModal)
-            Else
-                MsgBox("Nicht registriertes Command" & vbCrLf & strErrors, MsgBoxStyle.Critical)
-            End If
         End Sub
 
         ''' <summary>

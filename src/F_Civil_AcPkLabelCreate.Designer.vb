@@ -759,8 +759,8 @@ Partial Class F_Civil_AcPkLabelCreate
         '
         'CHK_LabelOnInterval
         '
-        Me.CHK_LabelOnInterval.Checked = My.MySettings.Default.AnRegelmaessigenAbstaenden_CHK
-        Me.CHK_LabelOnInterval.DataBindings.Add(New System.Windows.Forms.Binding("Checked", My.MySettings.Default, "AnRegelmaessigenAbstaenden_CHK", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
+        Me.CHK_LabelOnInterval.Checked = My.MySettings.Default.LastSel_LabelOnCorrdorInterval
+        Me.CHK_LabelOnInterval.DataBindings.Add(New System.Windows.Forms.Binding("Checked", My.MySettings.Default, "LastSel_LabelOnCorrdorInterval", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
         Me.CHK_LabelOnInterval.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CHK_LabelOnInterval.Location = New System.Drawing.Point(3, 40)
         Me.CHK_LabelOnInterval.Name = "CHK_LabelOnInterval"
@@ -773,8 +773,8 @@ Partial Class F_Civil_AcPkLabelCreate
         '
         'CHK_LabelOnSections
         '
-        Me.CHK_LabelOnSections.Checked = My.MySettings.Default.AnSchnittpunktenMitBruchkanten_CHK
-        Me.CHK_LabelOnSections.DataBindings.Add(New System.Windows.Forms.Binding("Checked", My.MySettings.Default, "AnSchnittpunktenMitBruchkanten_CHK", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
+        Me.CHK_LabelOnSections.Checked = My.MySettings.Default.LastSel_LabelOnCorridorAtSection
+        Me.CHK_LabelOnSections.DataBindings.Add(New System.Windows.Forms.Binding("Checked", My.MySettings.Default, "LastSel_LabelOnCorridorAtSection", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
         Me.CHK_LabelOnSections.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CHK_LabelOnSections.Location = New System.Drawing.Point(3, 21)
         Me.CHK_LabelOnSections.Name = "CHK_LabelOnSections"

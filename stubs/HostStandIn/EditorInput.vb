@@ -520,7 +520,7 @@ Namespace HostStandIn
         End Function
 
         Friend Function DefaultPick(ent As Entity) As Point3d
-            If TypeOf ent Is Curve Then Return DirectCast(ent, Curve).StartPoint
+            If TypeOf ent Is Curve AndAlso DirectCast(ent, Curve).Pts().Count > 0 Then Return DirectCast(ent, Curve).StartPoint
             If TypeOf ent Is BlockReference Then Return DirectCast(ent, BlockReference).Position
             Return Point3d.Origin
         End Function

@@ -181,7 +181,7 @@ Public Class F_Civil_AcQpIntPnts
                                                                                 Me.COMB_LaengenSchnitte.Text, Val(Me.TXT_NumberOfDecimalplacesCoords.Text),
                                                                                 Val(Me.TXT_NumberOfDecimalplacesHeight.Text), Me.TXT_DecimalSeparator.Text)
             If Not (oColl Is Nothing) AndAlso oColl.Count > 0 Then
-                For Each oPntData In oColl
+                For Each oPntData As Object() In oColl
                     Me.DGV_Points.Rows.Add(oPntData)
                 Next
             Else
@@ -318,7 +318,7 @@ Public Class F_Civil_AcQpIntPnts
         If bOk Then
             Dim sLine As String = ""
             ' Trim also removes a tab, so a tab or blank separator falls back to ";".
-            Dim sFs As String = My.Settings.AsciiExportFieldSep.Trim
+            Dim sFs As String = Me.TXT_AsciiExportFieldSep.Text.Trim
             If sFs.Length = 0 Then sFs = ";"
             For Each oDataRow As DataGridViewRow In Me.DGV_Points.Rows
                 If CBool(oDataRow.Cells(5).Value) = True Then
@@ -328,7 +328,7 @@ Public Class F_Civil_AcQpIntPnts
                     sLine &= oDataRow.Cells(1).Value.ToString & sFs
                     sLine &= oDataRow.Cells(2).Value.ToString & sFs
                     sLine &= oDataRow.Cells(3).Value.ToString & sFs
-                    sLine &= oDataRow.Cells(4).Value.ToString & vbCrLf
+                    sLine &= CStr(oDataRow.Cells(4).Value) & vbCrLf
                 End If
             Next
             Try

@@ -84,9 +84,9 @@ Public Class PkLabelTests
 
     <Fact>
     Public Sub AtSections_AddsTheSampleLineStationToTheCorridorAndLabelsOnlyThere()
+        Dim out = TestHost.Open(Drawing)
         Settings.AnRegelmaessigenAbstaenden_CHK = True
         Settings.AnSchnittpunktenMitBruchkanten_CHK = False
-        Dim out = TestHost.Open(Drawing)
         FillAndStart("G1", False, True)
         HostStandIn.Host.RunCommand("ISHCT_AcPkLabelCreate")
         Assert.Contains("Erstellung der Labels abgeschlossen", out.ToString())

@@ -15,12 +15,6 @@ Public Class QpIntPosTests
         "SAMPLELINEGROUP handle=51 name=QP-A2 alignment=50" & vbLf &
         "SAMPLELINE handle=52 name=A2-1 group=51 station=50"
 
-    ' The dialog saves its boxes to the settings on closing; each test starts from the defaults
-    ' (4 decimals for coordinates, 2 for heights, "," as decimal and ";" as field separator).
-    Public Sub New()
-        TORTERIO.My.MySettings.Default.Reset()
-    End Sub
-
     Private Shared Function Rows(dlg As F_Civil_AcQpIntPnts) As String()
         Return dlg.DGV_Points.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(
             Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))).ToArray()

@@ -13,6 +13,8 @@ Friend Module TestHost
         HostConsole.Output = out
         HostConsole.Input = New StringReader(String.Join(vbLf, answers))
         HostSession.OpenDocument(DrawingFile.Load(path), path)
+        ' Dialogs save their choices in the user's settings; every test starts from the defaults.
+        TORTERIO.My.MySettings.Default.Reset()
         Host.ConfirmMessageBoxes()
         If Not pLoaded Then
             Host.LoadPlugin(GetType(TORTERIO.TORTERIO_CivilTools_Load).Assembly)

@@ -11,10 +11,10 @@
 '   selection            handles separated by spaces or commas, or "ALL" for every entity passing the
 '   (GetSelection)       filter; named entities failing the filter are dropped; an unknown handle
 '                        asks again. An empty selection gives Status Error and Value Nothing.
-'   number / text        GetDouble: a number (invariant culture); GetString: the text (up to the first
+'   number / text        GetDouble: a number (invariant culture); GetInteger: a whole number; GetString: the text (up to the first
 '                        space unless AllowSpaces).
 '   empty line = Enter   GetEntity / GetPoint: None when AllowNone, else Cancel; GetSelection: Error;
-'                        GetDouble / GetString: the default value when UseDefaultValue, else Cancel
+'                        GetDouble / GetInteger / GetString: the default value when UseDefaultValue, else Cancel
 '                        (GetString without default: OK with "").
 '   "CANCEL" or end of input = Esc: Cancel.
 ' Selection (GetSelection, SelectAll, ALL) runs over the live entities owned by a layout (model or
@@ -76,6 +76,8 @@ Namespace Autodesk.AutoCAD.EditorInput
 
         Public Property AllowNone As Boolean
         Public Property UseBasePoint As Boolean
+        ' Only the rubber band of an interactive pick starts there; the typed answer is the point itself.
+        Public Property BasePoint As Point3d
     End Class
 
     Public Class PromptNumericalOptions
@@ -98,6 +100,16 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Sub
 
         Public Property DefaultValue As Double
+    End Class
+
+    Public Class PromptIntegerOptions
+        Inherits PromptNumericalOptions
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property DefaultValue As Integer
     End Class
 
     Public Class PromptStringOptions
@@ -190,6 +202,22 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Sub
 
         Public ReadOnly Property Value As Double
+            Get
+                Return _value
+            End Get
+        End Property
+    End Class
+
+    Public Class PromptIntegerResult
+        Inherits PromptResult
+        Private ReadOnly _value As Integer
+
+        Friend Sub New(status As PromptStatus, value As Integer)
+            MyBase.New(status)
+            _value = value
+        End Sub
+
+        Public ReadOnly Property Value As Integer
             Get
                 Return _value
             End Get
@@ -433,6 +461,27 @@ Namespace Autodesk.AutoCAD.EditorInput
                     HostConsole.Output.WriteLine("A negative value is not allowed.")
                 Else
                     Return New PromptDoubleResult(PromptStatus.OK, v)
+                End If
+            Loop
+        End Function
+
+        Public Function GetInteger(options As PromptIntegerOptions) As PromptIntegerResult
+            Do
+                Dim line = Ask(options.Message)
+                If line Is Nothing Then Return New PromptIntegerResult(PromptStatus.Cancel, 0)
+                If line = "" Then
+                    If options.UseDefaultValue Then Return New PromptIntegerResult(PromptStatus.OK, options.DefaultValue)
+                    Return New PromptIntegerResult(PromptStatus.Cancel, 0)
+                End If
+                Dim v As Integer
+                If Not Integer.TryParse(line, NumberStyles.Integer, CultureInfo.InvariantCulture, v) Then
+                    HostConsole.Output.WriteLine("Invalid integer '" & line & "'.")
+                ElseIf v = 0 AndAlso Not options.AllowZero Then
+                    HostConsole.Output.WriteLine("Zero is not allowed.")
+                ElseIf v < 0 AndAlso Not options.AllowNegative Then
+                    HostConsole.Output.WriteLine("A negative value is not allowed.")
+                Else
+                    Return New PromptIntegerResult(PromptStatus.OK, v)
                 End If
             Loop
         End Function

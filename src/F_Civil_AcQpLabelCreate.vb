@@ -78,10 +78,12 @@ Public Class F_Civil_AcQpLabelCreate
         ' fillStatBar copies the form title during Load, so this title only reaches the status bar
         ' if this runs before Load.
         Me.Text = "TORTERIO_CivilTools: PlLabelCreate"
-        Me.CHK_LabelOnBreaklineIntersections.Checked = False
-        Me.CHK_LabelOnInterval.Checked = False
-        Me.CHK_LabelOnVertizes.Checked = False
-        Me.CHK_LabelOnPolylineVertizes.Checked = True
+        ' The options are set through the settings they are bound to: the bindings fill the check
+        ' boxes from the settings when the form is shown, over values set on the boxes here.
+        My.MySettings.Default.AnSchnittpunktenMitBruchkanten_CHK = False
+        My.MySettings.Default.AnRegelmaessigenAbstaenden_CHK = False
+        My.MySettings.Default.AnKnickpunkten_CHK = False
+        My.MySettings.Default.AnVertizesVonPolylinen_CHK = True
         ' Set last so the Load checks and CMD_Start see the polyline mode.
         pIsInitializedForPolyPoints = True
     End Sub

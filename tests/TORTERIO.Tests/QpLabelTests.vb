@@ -59,11 +59,14 @@ Public Class QpLabelTests
                 For i = 0 To combos.Length - 1
                     combos(i).SelectedItem = If(attTags(i) = "", "<nicht beschriften>", attTags(i))
                 Next
-                dlg.CHK_LabelOnInterval.Checked = False
-                dlg.CHK_LabelOnVertizes.Checked = False
-                dlg.CHK_LabelOnBreaklineIntersections.Checked = False
+                ' The polyline command opens with only its own option ticked.
+                If command = "ISHCT_AcQpLabelCreate" Then
+                    dlg.CHK_LabelOnInterval.Checked = False
+                    dlg.CHK_LabelOnVertizes.Checked = False
+                    dlg.CHK_LabelOnBreaklineIntersections.Checked = False
+                    dlg.CHK_LabelOnPolylineVertizes.Checked = False
+                End If
                 dlg.CHK_DeletePreviousObjects.Checked = False
-                dlg.CHK_LabelOnPolylineVertizes.Checked = (command = "ISHCT_AcPlLabelCreate")
                 setUp(dlg)
                 dlg.CMD_Start.PerformClick()
             End Sub)
@@ -121,10 +124,12 @@ Public Class QpLabelTests
     End Sub
 
     <Fact>
-    Public Sub NoLabelOptionTicked_IsReportedAndNothingIsMade()
+    Public Sub NoLabelOptionTicked_IsReportedAndNothingIsMadeOrErased()
         Dim out = TestHost.Open(Drawing)
-        Run("ISHCT_AcQpLabelCreate", Sub(dlg) dlg.CHK_LabelOnPolylineVertizes.Checked = False, "H", "", "", "", "", "", "")
+        Run("ISHCT_AcQpLabelCreate", Sub(dlg) dlg.CHK_DeletePreviousObjects.Checked = True, "H", "", "", "", "", "", "")
         Assert.Contains("keine Beschriftungsoption markiert (angehakt)", out.ToString())
-        Assert.Empty(LabelsOf(TestHost.Saved()))
+        Dim dwg = TestHost.Saved()
+        Assert.NotNull(DrawingText.LineOf(dwg, "50"))
+        Assert.Empty(LabelsOf(dwg))
     End Sub
 End Class

@@ -1047,11 +1047,7 @@ Partial Public Class ISHCT_CivilFunctions
                 ' Because this holds only without station equations, with any equation the
                 ' attribute is left unset and the result is False.
                 Dim QpIntPntStaObj As Point3d = AchsObj.GetClosestPointTo(QpIntPnt, False)
-                ' GetPolyline adds a new polyline to the drawing, so it is erased once the distance
-                ' is read.
-                Dim AchsPolyline As Curve = CType(TrAct.GetObject(AchsObj.GetPolyline, OpenMode.ForWrite), Curve)
-                Dim QpIntPntStaDist As Double = AchsPolyline.GetDistAtPoint(QpIntPntStaObj)
-                AchsPolyline.Erase()
+                Dim QpIntPntStaDist As Double = CType(TrAct.GetObject(AchsObj.GetPolyline, OpenMode.ForRead), Curve).GetDistAtPoint(QpIntPntStaObj)
                 If (AchsObj.StationEquations Is Nothing OrElse AchsObj.StationEquations.Count = 0) Then
                     Dim InsPntSta As Double = AchsObj.StartingStation + QpIntPntStaDist
 

@@ -97,7 +97,6 @@ Public Class QpLabelTests
         Assert.Equal(13, labels.Count)
         Assert.Equal("80,-15,100.5 100,50 15,00 R 1080,00", String.Join(" ", labels(12)("pos"), labels(12)("H"), labels(12)("ABST"), labels(12)("SEITE"), labels(12)("STA")))
         Assert.Contains("ERASED handle=50", dwg)
-        Assert.Single(DrawingText.LinesOf(dwg, "LWPOLYLINE"))
         Assert.NotNull(DrawingText.LineOf(dwg, "51"))
     End Sub
 

@@ -89,10 +89,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                     If items(i).TypeCode <> 1001 Then Throw New ArgumentException("eBadDxfSequence: xdata must start with a 1001 application name.")
                     Dim app = CStr(items(i).Value)
                     If mDb IsNot Nothing AndAlso Not mDb.RegApps.Has(app) Then Throw New InvalidOperationException("eRegappIdNotFound: " & app)
-                    Dim j = i + 1
-                    While j < items.Length AndAlso items(j).TypeCode <> 1001
-                        j += 1
-                    End While
+                    Dim j = SectionEnd(items, i)
                     RemoveXDataSection(app)
                     If j > i + 1 Then mXData.AddRange(items.Skip(i).Take(j - i))
                     i = j
@@ -103,14 +100,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function GetXDataForApplication(applicationName As String) As ResultBuffer
             Dim start = FindXDataSection(applicationName)
             If start < 0 Then Return Nothing
-            Dim res As New ResultBuffer()
-            res.Add(mXData(start))
+            Return New ResultBuffer(mXData.GetRange(start, SectionEnd(mXData, start) - start).ToArray())
+        End Function
+
+        ' Index just after the xdata section that starts (with its 1001 name) at start.
+        Private Shared Function SectionEnd(items As IList(Of TypedValue), start As Integer) As Integer
             Dim j = start + 1
-            While j < mXData.Count AndAlso mXData(j).TypeCode <> 1001
-                res.Add(mXData(j))
+            While j < items.Count AndAlso items(j).TypeCode <> 1001
                 j += 1
             End While
-            Return res
+            Return j
         End Function
 
         Private Function FindXDataSection(app As String) As Integer
@@ -123,11 +122,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private Sub RemoveXDataSection(app As String)
             Dim start = FindXDataSection(app)
             If start < 0 Then Return
-            Dim j = start + 1
-            While j < mXData.Count AndAlso mXData(j).TypeCode <> 1001
-                j += 1
-            End While
-            mXData.RemoveRange(start, j - start)
+            mXData.RemoveRange(start, SectionEnd(mXData, start) - start)
         End Sub
 
         ' Erasing an object also erases what it owns (attributes of a block reference).

@@ -78,13 +78,9 @@ Namespace Autodesk.AutoCAD.Geometry
 
         ' Crossing point of the two unbounded lines; Nothing when they are parallel.
         Public Function IntersectWith(other As LinearEntity2d) As Point2d()
-            Dim d1 = Direction, d2 = other.Direction
-            Dim den = d1.X * d2.Y - d1.Y * d2.X
-            Dim scale = d1.Length * d2.Length
-            If scale = 0 OrElse Math.Abs(den) <= 1.0E-12 * scale Then Return Nothing
-            Dim w = BasePoint.GetVectorTo(other.BasePoint)
-            Dim t = (w.X * d2.Y - w.Y * d2.X) / den
-            Return New Point2d() {EvaluatePoint(t)}
+            Dim s As Double, t As Double
+            If Not HostStandIn.PolyMath.LineCross(BasePoint, Direction, other.BasePoint, other.Direction, s, t) Then Return Nothing
+            Return New Point2d() {EvaluatePoint(s)}
         End Function
     End Class
 

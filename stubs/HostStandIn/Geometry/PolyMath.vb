@@ -283,13 +283,21 @@ Namespace HostStandIn
             Return res
         End Function
 
-        Private Function Cross2d(p0 As Point2d, p1 As Point2d, q0 As Point2d, q1 As Point2d, ByRef s As Double) As Boolean
-            Dim r = p0.GetVectorTo(p1), d = q0.GetVectorTo(q1), w = p0.GetVectorTo(q0)
+        ' Crossing of the unbounded lines p + s * r and q + t * d; False when they are parallel
+        ' (or a direction is zero).
+        Friend Function LineCross(p As Point2d, r As Vector2d, q As Point2d, d As Vector2d, ByRef s As Double, ByRef t As Double) As Boolean
             Dim den = r.X * d.Y - r.Y * d.X
             Dim scale = r.Length * d.Length
             If scale = 0 OrElse Math.Abs(den) <= 0.000000000001 * scale Then Return False
+            Dim w = p.GetVectorTo(q)
             s = (w.X * d.Y - w.Y * d.X) / den
-            Dim t = (w.X * r.Y - w.Y * r.X) / den
+            t = (w.X * r.Y - w.Y * r.X) / den
+            Return True
+        End Function
+
+        Private Function Cross2d(p0 As Point2d, p1 As Point2d, q0 As Point2d, q1 As Point2d, ByRef s As Double) As Boolean
+            Dim r = p0.GetVectorTo(p1), d = q0.GetVectorTo(q1), t As Double
+            If Not LineCross(p0, r, q0, d, s, t) Then Return False
             Dim es = PointTol / r.Length, et = PointTol / d.Length
             If s < -es OrElse s > 1 + es OrElse t < -et OrElse t > 1 + et Then Return False
             s = Math.Max(0, Math.Min(1, s))

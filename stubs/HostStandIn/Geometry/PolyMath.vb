@@ -37,6 +37,10 @@ Namespace HostStandIn
             Return pts((i + 1) Mod pts.Count)
         End Function
 
+        Private Function SegLength(pts As IList(Of Point3d), i As Integer) As Double
+            Return SegStart(pts, i).DistanceTo(SegEnd(pts, i))
+        End Function
+
         Private Function CheckParam(pts As IList(Of Point3d), closed As Boolean, param As Double) As Double
             Dim e = EndParam(pts, closed)
             If param < -ParamTol * Math.Max(1, e) OrElse param > e + ParamTol * Math.Max(1, e) Then
@@ -61,7 +65,7 @@ Namespace HostStandIn
         Public Function Length(pts As IList(Of Point3d), closed As Boolean) As Double
             Dim sum = 0.0
             For i = 0 To SegCount(pts, closed) - 1
-                sum += SegStart(pts, i).DistanceTo(SegEnd(pts, i))
+                sum += SegLength(pts, i)
             Next
             Return sum
         End Function
@@ -71,9 +75,9 @@ Namespace HostStandIn
             Locate(pts, closed, param, seg, t)
             Dim sum = 0.0
             For i = 0 To seg - 1
-                sum += SegStart(pts, i).DistanceTo(SegEnd(pts, i))
+                sum += SegLength(pts, i)
             Next
-            If SegCount(pts, closed) > 0 Then sum += t * SegStart(pts, seg).DistanceTo(SegEnd(pts, seg))
+            If SegCount(pts, closed) > 0 Then sum += t * SegLength(pts, seg)
             Return sum
         End Function
 
@@ -86,7 +90,7 @@ Namespace HostStandIn
             Dim n = SegCount(pts, closed)
             Dim acc = 0.0
             For i = 0 To n - 1
-                Dim l = SegStart(pts, i).DistanceTo(SegEnd(pts, i))
+                Dim l = SegLength(pts, i)
                 If dist <= acc + l OrElse i = n - 1 Then
                     If l = 0 Then Return i
                     Return i + Math.Max(0, Math.Min(1, (dist - acc) / l))

@@ -326,10 +326,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
+        ' True when the transaction already holds the object (recorded or added).
+        Private Function Holds(obj As DBObject) As Boolean
+            Return mSnapshots.ContainsKey(obj) OrElse mAdded.Contains(obj)
+        End Function
+
         Friend Sub Record(obj As DBObject)
-            If mDone OrElse mSnapshots.ContainsKey(obj) OrElse mAdded.Contains(obj) Then Return
-            mSnapshots(obj) = New Snapshot With {.Db = obj.mDb, .Record = obj.ToRecord(), .Erased = obj.mErased, .Owner = obj.mOwner}
-            mOpened.Add(obj)
+            If mDone OrElse Holds(obj) Then Return
+            TakeSnapshot(obj, New Snapshot With {.Db = obj.mDb, .Record = obj.ToRecord(), .Erased = obj.mErased, .Owner = obj.mOwner})
         End Sub
 
         Friend Sub RecordAdded(obj As DBObject)
@@ -350,7 +354,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim obj = id.Target
             If obj Is Nothing Then Throw New InvalidOperationException("eInvalidObjectId: " & id.Handle.ToString())
             If obj.mErased AndAlso Not openErased Then Throw New InvalidOperationException("eWasErased: " & id.Handle.ToString())
-            Dim first = Not mSnapshots.ContainsKey(obj) AndAlso Not mAdded.Contains(obj)
+            Dim first = Not Holds(obj)
             Record(obj)
             If mode = OpenMode.ForWrite Then
                 obj.mWrite = True
@@ -391,7 +395,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         Private Sub TakeSnapshot(obj As DBObject, s As Snapshot)
-            If mSnapshots.ContainsKey(obj) OrElse mAdded.Contains(obj) Then Return
+            If Holds(obj) Then Return
             mSnapshots(obj) = s
             mOpened.Add(obj)
         End Sub

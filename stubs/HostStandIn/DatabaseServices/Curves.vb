@@ -167,7 +167,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Protected Friend Overrides Sub WriteTo(r As DwgRecord)
             MyBase.WriteTo(r)
-            r.Put("pts", String.Join(";", mVerts.Select(Function(v) DwgRecord.FormatDbl(v.X) & "," & DwgRecord.FormatDbl(v.Y))))
+            r.Put("pts", String.Join(";", mVerts.Select(Function(v) DwgRecord.FormatPt(v))))
             If mElevation <> 0 Then r.Put("elev", mElevation)
             If mClosed Then r.Put("closed", True)
         End Sub

@@ -117,10 +117,7 @@ Namespace HostStandIn
             If TypeOf value Is Single Then Return FormatDbl(CDbl(value))
             If TypeOf value Is Boolean Then Return If(CBool(value), "1", "0")
             If TypeOf value Is Point3d Then Return FormatPt(CType(value, Point3d))
-            If TypeOf value Is Point2d Then
-                Dim p = CType(value, Point2d)
-                Return FormatDbl(p.X) & "," & FormatDbl(p.Y)
-            End If
+            If TypeOf value Is Point2d Then Return FormatPt(CType(value, Point2d))
             If TypeOf value Is ObjectId Then Return CType(value, ObjectId).HandleValue.ToString("X")
             If TypeOf value Is Handle Then Return CType(value, Handle).Value.ToString("X")
             If TypeOf value Is [Enum] Then Return Convert.ToInt64(value, Inv).ToString(Inv)
@@ -136,6 +133,10 @@ Namespace HostStandIn
 
         Friend Shared Function FormatPt(p As Point3d) As String
             Return FormatDbl(p.X) & "," & FormatDbl(p.Y) & "," & FormatDbl(p.Z)
+        End Function
+
+        Friend Shared Function FormatPt(p As Point2d) As String
+            Return FormatDbl(p.X) & "," & FormatDbl(p.Y)
         End Function
 
         Friend Shared Function ParseDbl(s As String) As Double

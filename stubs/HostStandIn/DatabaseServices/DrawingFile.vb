@@ -342,7 +342,7 @@ Namespace HostStandIn
                 Dim lineNo = k + 1
                 Dim r = Fail(path, lineNo, Function() DwgRecord.Parse(t, lineNo, db))
                 If r.Keyword <> "ERASED" AndAlso Not Kinds().ContainsKey(r.Keyword) Then
-                    Throw New FormatException(path & " line " & lineNo & ": unknown keyword " & r.Keyword)
+                    Throw LineError(path, lineNo, "unknown keyword " & r.Keyword)
                 End If
                 recs.Add(r)
             Next
@@ -353,7 +353,7 @@ Namespace HostStandIn
             For Each r In recs
                 If r.Has("handle") Then
                     Dim h = Fail(path, r.LineNumber, Function() r.HandleValue("handle"))
-                    If Not used.Add(h) Then Throw New FormatException(path & " line " & r.LineNumber & ": duplicate handle " & h.ToString("X"))
+                    If Not used.Add(h) Then Throw LineError(path, r.LineNumber, "duplicate handle " & h.ToString("X"))
                     next1 = Math.Max(next1, h + 1)
                 End If
             Next
@@ -370,7 +370,7 @@ Namespace HostStandIn
                 If r.Has("handle") Then
                     existing = db.Lookup(r.HandleValue("handle"))
                     If existing IsNot Nothing AndAlso existing.GetType() IsNot t Then
-                        Throw New FormatException(path & " line " & r.LineNumber & ": handle " & r.Str("handle") & " is reserved for the standard " & KeywordOf(existing.GetType()))
+                        Throw LineError(path, r.LineNumber, "handle " & r.Str("handle") & " is reserved for the standard " & KeywordOf(existing.GetType()))
                     End If
                 ElseIf GetType(SymbolTableRecord).IsAssignableFrom(t) Then
                     Dim tbl = TableFor(db, t)
@@ -419,17 +419,17 @@ Namespace HostStandIn
                 ElseIf TypeOf o Is AttributeReference Then
                     If r.Has("owner") Then
                         ownerId = r.Ref("owner")
-                        If Not TypeOf ownerId.Target Is BlockReference Then Throw New FormatException(path & " line " & r.LineNumber & ": owner " & r.Str("owner") & " is not an INSERT")
+                        If Not TypeOf ownerId.Target Is BlockReference Then Throw LineError(path, r.LineNumber, "owner " & r.Str("owner") & " is not an INSERT")
                     ElseIf lastInsert IsNot Nothing Then
                         ownerId = lastInsert.ObjectId
                     Else
-                        Throw New FormatException(path & " line " & r.LineNumber & ": ATTRIB without owner and no INSERT above it")
+                        Throw LineError(path, r.LineNumber, "ATTRIB without owner and no INSERT above it")
                     End If
                 ElseIf TypeOf o Is Entity Then
                     Dim key = If(TypeOf o Is BlockReference, "inblock", "block")
                     If r.Has(key) Then
                         ownerId = db.Blocks.Find(r.Str(key))
-                        If ownerId.IsNull Then Throw New FormatException(path & " line " & r.LineNumber & ": unknown block " & r.Str(key))
+                        If ownerId.IsNull Then Throw LineError(path, r.LineNumber, "unknown block " & r.Str(key))
                     Else
                         ownerId = db.ModelSpace.ObjectId
                     End If
@@ -454,8 +454,13 @@ Namespace HostStandIn
             Try
                 Return f()
             Catch ex As Exception
-                Throw New FormatException(path & " line " & lineNumber & ": " & ex.Message, ex)
+                Throw LineError(path, lineNumber, ex.Message, ex)
             End Try
+        End Function
+
+        ' An error in the given line of the file (the message starts with the file and line).
+        Private Function LineError(path As String, lineNumber As Integer, message As String, Optional inner As Exception = Nothing) As FormatException
+            Return New FormatException(path & " line " & lineNumber & ": " & message, inner)
         End Function
 
         Public Sub Save(db As Database, path As String)

@@ -129,11 +129,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub [Erase]()
             Touch()
             mErased = True
-            If mDb IsNot Nothing Then
-                For Each child In mDb.ChildrenOf(Me).ToList()
-                    child.Erase()
-                Next
-            End If
+            For Each child In Children().ToList()
+                child.Erase()
+            Next
         End Sub
 
         ' A copy of the object's state that is not in any database.
@@ -158,6 +156,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 other.mXData = x
             End If
         End Sub
+
+        ' The live objects this one owns, in insertion order (none outside a database).
+        Friend Function Children() As IEnumerable(Of DBObject)
+            If mDb Is Nothing Then Return New DBObject() {}
+            Return mDb.ChildrenOf(Me)
+        End Function
 
         ' Records the object in the top transaction of its database (for rollback).
         Friend Sub Touch()

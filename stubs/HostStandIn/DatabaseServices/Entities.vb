@@ -315,8 +315,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         Private Function Items() As List(Of ObjectId)
-            If mOwner.Database Is Nothing Then Return New List(Of ObjectId)
-            Return mOwner.Database.ChildrenOf(mOwner).OfType(Of AttributeReference)().Select(Function(a) a.ObjectId).ToList()
+            Return mOwner.Children().OfType(Of AttributeReference)().Select(Function(a) a.ObjectId).ToList()
         End Function
 
         Public ReadOnly Property Count As Integer
@@ -420,18 +419,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overrides Function ExtentPoints() As IEnumerable(Of Point3d)
             Dim res As New List(Of Point3d)
             Dim d = Definition
-            If d IsNot Nothing AndAlso d.Database IsNot Nothing Then
+            If d IsNot Nothing Then
                 Dim m = BlockTransform
-                For Each e In d.Database.ChildrenOf(d).OfType(Of Entity)()
+                For Each e In d.Children().OfType(Of Entity)()
                     If TypeOf e Is AttributeDefinition Then Continue For
                     res.AddRange(e.ExtentPoints().Select(Function(p) m.Apply(p)))
                 Next
             End If
-            If mDb IsNot Nothing Then
-                For Each a In mDb.ChildrenOf(Me).OfType(Of Entity)()
-                    res.AddRange(a.ExtentPoints())
-                Next
-            End If
+            For Each a In Children().OfType(Of Entity)()
+                res.AddRange(a.ExtentPoints())
+            Next
             If res.Count = 0 Then res.Add(mPosition)
             Return res
         End Function

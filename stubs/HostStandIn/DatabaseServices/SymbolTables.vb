@@ -10,8 +10,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Implements IEnumerable
 
         Friend Function Records() As IEnumerable(Of SymbolTableRecord)
-            If mDb Is Nothing Then Return New SymbolTableRecord() {}
-            Return mDb.ChildrenOf(Me).OfType(Of SymbolTableRecord)()
+            Return Children().OfType(Of SymbolTableRecord)()
         End Function
 
         Friend Function Find(name As String) As ObjectId
@@ -158,9 +157,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Dim ids As New List(Of ObjectId)
-            If mDb IsNot Nothing Then ids.AddRange(mDb.ChildrenOf(Me).Select(Function(o) o.ObjectId))
-            Return ids.GetEnumerator()
+            Return Children().Select(Function(o) o.ObjectId).ToList().GetEnumerator()
         End Function
 
         Protected Friend Overrides Sub WriteTo(r As DwgRecord)

@@ -38,15 +38,17 @@ Namespace Autodesk.AutoCAD.Geometry
                 t * x * y + s * z, t * y * y + c, t * y * z - s * x, 0,
                 t * x * z - s * y, t * y * z + s * x, t * z * z + c, 0,
                 0, 0, 0, 1}
-            Dim rot = New Matrix3d(r)
-            Dim cv = center.GetAsVector()
-            Return Displacement(cv) * rot * Displacement(cv.Negate())
+            Return About(center, New Matrix3d(r))
         End Function
 
         Friend Shared Function Scaling(sx As Double, sy As Double, sz As Double, center As Point3d) As Matrix3d
+            Return About(center, New Matrix3d(New Double() {sx, 0, 0, 0, 0, sy, 0, 0, 0, 0, sz, 0, 0, 0, 0, 1}))
+        End Function
+
+        ' The transform m (which keeps the origin fixed) moved so that it keeps center fixed.
+        Private Shared Function About(center As Point3d, m As Matrix3d) As Matrix3d
             Dim cv = center.GetAsVector()
-            Dim s = New Matrix3d(New Double() {sx, 0, 0, 0, 0, sy, 0, 0, 0, 0, sz, 0, 0, 0, 0, 1})
-            Return Displacement(cv) * s * Displacement(cv.Negate())
+            Return Displacement(cv) * m * Displacement(cv.Negate())
         End Function
 
         Public Function Inverse() As Matrix3d

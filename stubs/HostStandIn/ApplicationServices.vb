@@ -65,9 +65,21 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             End Get
         End Property
 
-        ' Never raised: the pickfirst set only changes through Editor.SetImpliedSelection here,
-        ' and there is no interactive user between commands.
+        ' Raised by Editor.SetImpliedSelection when the pickfirst set changes. A change made by a
+        ' handler while the event runs is kept but raises no further event, so a handler that
+        ' sets the selection cannot recurse.
         Public Event ImpliedSelectionChanged As EventHandler
+        Private mRaisingSelectionChanged As Boolean
+
+        Friend Sub OnImpliedSelectionChanged()
+            If mRaisingSelectionChanged Then Return
+            mRaisingSelectionChanged = True
+            Try
+                RaiseEvent ImpliedSelectionChanged(Me, EventArgs.Empty)
+            Finally
+                mRaisingSelectionChanged = False
+            End Try
+        End Sub
 
         Public Function LockDocument() As DocumentLock
             LockCount += 1

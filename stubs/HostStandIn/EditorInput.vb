@@ -484,8 +484,11 @@ Namespace Autodesk.AutoCAD.EditorInput
             Return New PromptSelectionResult(PromptStatus.OK, _implied)
         End Function
 
+        ' The document's ImpliedSelectionChanged is raised when the set of ids differs from before.
         Public Sub SetImpliedSelection(selectedObjects As ObjectId())
+            Dim old = _implied
             _implied = If(selectedObjects, {}).ToArray()
+            If old.Length <> _implied.Length OrElse old.Except(_implied).Any() Then _doc.OnImpliedSelectionChanged()
         End Sub
     End Class
 

@@ -124,7 +124,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private mHeight As Double = 2.5
         Private mRotation As Double
 
-        Friend Sub New()
+        Public Sub New()
         End Sub
 
         Public Property Position As Point3d

@@ -245,6 +245,13 @@ Namespace Autodesk.AutoCAD.Geometry
             Return Math.Atan2(CrossProduct(v).Length, DotProduct(v))
         End Function
 
+        ' Angle from this vector to v, counterclockwise about the reference vector, in [0, 2*pi).
+        Public Function GetAngleTo(v As Vector3d, referenceVector As Vector3d) As Double
+            Dim a = GetAngleTo(v)
+            If a > 0 AndAlso CrossProduct(v).DotProduct(referenceVector) < 0 Then a = 2 * Math.PI - a
+            Return a
+        End Function
+
         ' Angle of the vector projected onto the plane, measured from the plane's X axis
         ' counterclockwise about its normal, in [0, 2*pi).
         Public Function AngleOnPlane(plane As Plane) As Double

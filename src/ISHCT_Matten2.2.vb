@@ -293,10 +293,10 @@ Partial Public Class ISHCT_Matten2
                     Dim PntTrimCurve As Point3d = BaseCurve2D.GetClosestPointTo(CuttingPointZ0, False)
                     Dim DistToTrimCurve As Double = CuttingPointZ0.DistanceTo(PntTrimCurve)
 
-                    If DistToTrimCurve <= (BaseItem.pOffsetL + BaseItem.pOffsetL) Then
+                    If DistToTrimCurve <= (BaseItem.pOffsetL + BaseItem.pOffsetR) Then
                         Dim Vec1 = BaseCurve2D.GetFirstDerivative(PntTrimCurve)
                         Dim Vec2 = PntTrimCurve.GetVectorTo(CuttingPointZ0)
-                        Dim AngT As Double = Vec1.GetAngleTo(Vec2)
+                        Dim AngT As Double = Vec1.GetAngleTo(Vec2, Vector3d.ZAxis)
                         If (AngT > (2 * Math.PI)) Then
                             Debug.Print("sollte nicht sein1")
                         ElseIf (AngT < 0) Then
@@ -305,7 +305,7 @@ Partial Public Class ISHCT_Matten2
                             If DistToTrimCurve < BaseItem.pOffsetL Then
                                 trimCurve(BaseCurve2D, CuttingPoint, BaseItem.ExtendAtBlock)
                             End If
-                        ElseIf AngT < Math.PI Then
+                        ElseIf AngT > Math.PI Then
                             If DistToTrimCurve <= BaseItem.pOffsetR Then
                                 trimCurve(BaseCurve2D, CuttingPoint, BaseItem.ExtendAtBlock)
                             End If

@@ -351,10 +351,11 @@ Partial Public Class ISHCT_Matten2
                 ' lengths. The SortedList yields stations in ascending distance, which makes the
                 ' predecessor the neighbour along the line.
                 For Each myelem As mySegmentStation In myPointList.Values
+                    ' getPntM fills the station's segment points, which calcStationLengthValues reads.
+                    myelem.getPntM(Surf)
                     If predecessor IsNot Nothing Then myelem.calcStationLengthValues(predecessor, Surf)
 
                     predecessor = myelem
-                    myelem.getPntM(Surf)
                 Next
             End If
         End If

@@ -1092,6 +1092,9 @@ Public Class ISHCT_Matten
         ' Point2d.Origin doubles as "no hit". Every caller tests the distance to the origin, so a
         ' real exit point exactly at the drawing origin reads as no hit.
         Dim resPnt As Geometry.Point2d = Geometry.Point2d.Origin
+        ' The direction is compared below with Vector2d.Angle (0 to 2π), so a direction turned by
+        ' π or more (a backward roll) is brought into that range first.
+        RayDirection -= 2 * Math.PI * Math.Floor(RayDirection / (2 * Math.PI))
         Dim Pnt2 As Geometry.Point2d = Pnt.Convert2d(pPlane)
         Dim tmpVecEndpnt As Geometry.Point2d = ISHCT_Math.getPolarPoint(Pnt, RayMaxLength, RayDirection).Convert2d(pPlane)
 

@@ -16,10 +16,11 @@ Public Class MattenRollTests
     Private Shared ReadOnly Tags As String() = {"OFFSETR", "OFFSETL", "TYPE", "MINLEN_FORWARD", "MAXLEN_FORWARD", "MINLEN_BACKWARDS", "MAXLEN_BACKWARDS", "EXTEND_ATBLOCK", "MATERIAL",
         "ROLL_ID", "ROLL_ID_GROUP", "RESULT_LENC", "RESULT_LENLL", "RESULT_LENLR", "RESULT_PNTSL", "RESULT_PNTSR", "RESULT_PNTEL", "RESULT_PNTER"}
 
-    Private Shared Function BaseBlock(handle As String, pos As String, type As String, offR As String, offL As String, maxLen As String) As String
+    Private Shared Function BaseBlock(handle As String, pos As String, type As String, offR As String, offL As String, maxLen As String,
+                                      Optional rot As String = "0", Optional minLenBack As String = "0") As String
         Dim values As New Dictionary(Of String, String) From {{"OFFSETR", offR}, {"OFFSETL", offL}, {"TYPE", type}, {"MINLEN_FORWARD", "2"}, {"MAXLEN_FORWARD", maxLen},
-            {"MINLEN_BACKWARDS", "0"}, {"MAXLEN_BACKWARDS", "-1"}, {"EXTEND_ATBLOCK", "2"}}
-        Dim s = "INSERT handle=" & handle & " block=DIR pos=" & pos & vbLf
+            {"MINLEN_BACKWARDS", minLenBack}, {"MAXLEN_BACKWARDS", "-1"}, {"EXTEND_ATBLOCK", "2"}}
+        Dim s = "INSERT handle=" & handle & " block=DIR pos=" & pos & " rot=" & rot & vbLf
         For Each t In Tags
             s &= "ATTRIB owner=" & handle & " tag=" & t & " pos=0,0,0 text=""" & If(values.ContainsKey(t), values(t), "") & """ height=1" & vbLf
         Next
@@ -61,9 +62,10 @@ Public Class MattenRollTests
     End Function
 
     <Fact>
-    Public Sub CreatePolysByBlock_GeStopsAtABaseBlockInItsMat_KdAtTheRollEnd()
+    Public Sub CreatePolysByBlock_GeStopsAtABaseBlockInItsMat_KdAtTheRollEnd_AndBackwardsToTheBorder()
         TestHost.Open(Drawing(BaseBlock("50", "10,33,0", "KD", "2", "2", "-1") & BaseBlock("60", "40,13,0", "GE", "2", "2", "-1") &
-                              "LAYER name=" & P & "$ROLLENDE$" & vbLf & "LINE layer=" & P & "$ROLLENDE$ start=60,0,0 end=60,40,0" & vbLf), "30 50")
+                              BaseBlock("62", "73,26,0", "KD", "2", "2", "-1", (1.5 * Math.PI).ToString("R", Globalization.CultureInfo.InvariantCulture), "2") &
+                              "LAYER name=" & P & "$ROLLENDE$" & vbLf & "LINE layer=" & P & "$ROLLENDE$ start=60,0,0 end=60,40,0" & vbLf), "30 50 62")
         OpenPalette()
         ISHCT_Matten2.createPolysByBlock(Nothing)
         Dim lines = DrawingText.LinesOf(TestHost.Saved(), "LWPOLYLINE")
@@ -71,7 +73,9 @@ Public Class MattenRollTests
         ' there plus EXTEND_ATBLOCK, before its 3D length of 40.
         Assert.Contains(" layer=" & P & "$CENTER2D$ pts=10,15;42,15 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:48", lines(0))
         Assert.Contains(" layer=" & P & "$CENTER2D$ pts=10,33;60,33 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:80", lines(1))
-        Assert.Equal(2, lines.Length)
+        ' Block 62 points south; rolled backwards too, its roll crosses the whole surface.
+        Assert.Contains(" layer=" & P & "$CENTER2D$ pts=73,40;73,26;73,0 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:98", lines(2))
+        Assert.Equal(3, lines.Length)
     End Sub
 
     <Fact>

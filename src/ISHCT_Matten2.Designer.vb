@@ -476,10 +476,13 @@ Partial Public Class ISHCT_Matten2
                             Dim zCurve As Curve = TryCast(TrAct.GetObject(zRId, OpenMode.ForRead), Curve) 'as with Line, Arc or Polyline
                             If zCurve IsNot Nothing Then
                                 If zCurve.LayerId = layBlock3DR OrElse zCurve.LayerId = layBlock3DL Then
-                                    Dim pNtOnCenterline As Point3d = zCurve.GetOrthoProjectedCurve(pPlaneXY).GetClosestPointTo(BaseItem.PntZ0, False)
+                                    ' The border lies in the definition's coordinates; compared and used where the reference puts it.
+                                    Dim zCurveWorld As Curve = CType(zCurve.Clone(), Curve)
+                                    zCurveWorld.TransformBy(getBlRef.BlockTransform)
+                                    Dim pNtOnCenterline As Point3d = zCurveWorld.GetOrthoProjectedCurve(pPlaneXY).GetClosestPointTo(BaseItem.PntZ0, False)
                                     If pNtOnCenterline.DistanceTo(BaseItem.PntZ0) <= ToleranceDist Then
                                         Dim zCurveCoord As New Point3dCollection
-                                        zCurve.GetStretchPoints(zCurveCoord)
+                                        zCurveWorld.GetStretchPoints(zCurveCoord)
                                         ReturnValue = getProjectedCurveOptimized(zCurveCoord, ToleranceDist, ToleranceAngle)
                                     End If
                                 End If

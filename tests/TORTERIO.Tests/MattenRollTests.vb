@@ -79,6 +79,20 @@ Public Class MattenRollTests
     End Sub
 
     <Fact>
+    Public Sub CreatePolysByBlock_RlFollowsTheBorderOfAnotherRollsResultBlock()
+        TestHost.Open(Drawing(CentrelineOf30 & BaseBlock("70", "20,12.003743,0", "RL", "2", "2", "-1")), "70")
+        OpenPalette()
+        Dim ed = HostSession.ActiveDocument.Editor
+        ed.SetImpliedSelection({Id(&H30)})
+        ISHCT_Matten2.createBahnenByBlock(Nothing, Nothing)
+        ed.SetImpliedSelection({})
+        ISHCT_Matten2.createPolysByBlock(Nothing)
+        ' Block 70 stands on the right border of roll 30 (3 off its centreline across the 5 % slope).
+        Assert.Matches("layer=__AL_AL_STAR_D\$_____\$\$CENTER2D\$ pts=10,12\.003742\d*;20,12\.003742\d*;41\.99999\d*,12\.003742\d* xdata=TORTERIO_C3DMATTEN_RESULTPOLY\|1005:112$",
+                       DrawingText.LinesOf(TestHost.Saved(), "LWPOLYLINE").Last())
+    End Sub
+
+    <Fact>
     Public Sub CreateBahnenByBlock_DrapesCentreAndBordersOnTheSurface_ShiftsAttributesOnce()
         Dim out = TestHost.Open(Drawing(CentrelineOf30 & BaseBlock("40", "10,25,0", "PL", "1", "1", "-1") & "LWPOLYLINE handle=41 pts=10,25;30,25" & vbLf &
                                         BaseBlock("50", "10,33,0", "KD", "2", "2", "-1")))

@@ -182,7 +182,7 @@ Public Class MattenBaseBlockTests
     End Sub
 
     <Fact>
-    Public Sub CreateBaseBlockAsBreak_PlacesANewBaseBlockAtThePointOnTheRollAndErasesTheOldResults()
+    Public Sub CreateBaseBlockAsBreak_PlacesANewBaseBlockAtThePointOnTheRollErasesTheOldResultsAndRerollsTheOldBlock()
         TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
                               "LWPOLYLINE handle=50 pts=10,50;30,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:64",
                               "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
@@ -192,8 +192,9 @@ Public Class MattenBaseBlockTests
                       "20,49", "20,40")
         OpenPalette()
         ISHCT_Matten2.createBaseBlockAsBreak()
-        ' Rolling the old base block out again needs the centreline pieces of issue 13.
         Dim dwg = TestHost.Saved()
+        ' The old base block is rolled out again, up to the new one.
+        Assert.Contains(DrawingText.LinesOf(dwg, "LWPOLYLINE"), Function(l) l.Contains(" pts=10,50;22,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:64"))
         Assert.Equal({"50", "60"}, DrawingText.LinesOf(dwg, "ERASED").Select(Function(l) Field(l, "handle")).ToArray())
         Dim blk = NewBaseBlocks(dwg).Single()
         AssertPos(blk, 20, 49, 0)

@@ -40,11 +40,6 @@ Public Class AcLabelCreateTests
             End Function).ToArray()
     End Function
 
-    Private Shared Function Field(line As String, key As String) As String
-        Dim f = line.Split(" "c).FirstOrDefault(Function(p) p.StartsWith(key & "="))
-        Return If(f Is Nothing, "", f.Substring(key.Length + 1))
-    End Function
-
     <Fact>
     Public Sub LabelsAtPIs_ThenRerunAtIntervalFromStation_ErasesThemAndKeepsTheSettings()
         Dim out = TestHost.Open(Drawing)

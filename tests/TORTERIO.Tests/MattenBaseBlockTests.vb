@@ -41,13 +41,6 @@ Public Class MattenBaseBlockTests
         Return uc
     End Function
 
-    ' The value of key= in a written-back line.
-    Private Shared Function Field(line As String, key As String) As String
-        Dim v = Regex.Match(line, " " & key & "=(""(?:[^""\\]|\\.)*""|\S*)").Groups(1).Value
-        If v.StartsWith("""") Then v = v.Substring(1, v.Length - 2).Replace("\""", """")
-        Return v
-    End Function
-
     Private Shared Sub AssertPos(line As String, x As Double, y As Double, z As Double)
         Dim p = Field(line, "pos").Split(","c).Select(Function(s) Double.Parse(s, CultureInfo.InvariantCulture)).ToArray()
         Assert.Equal(x, p(0), 6)
@@ -57,10 +50,6 @@ Public Class MattenBaseBlockTests
 
     Private Shared Function Rot(line As String) As Double
         Return If(Field(line, "rot") = "", 0, Double.Parse(Field(line, "rot"), CultureInfo.InvariantCulture))
-    End Function
-
-    Private Shared Function Att(dwg As String, owner As String, tag As String) As String
-        Return Field(DrawingText.LinesOf(dwg, "ATTRIB").Single(Function(l) Field(l, "owner") = owner AndAlso Field(l, "tag") = tag), "text")
     End Function
 
     ' The base blocks the job added, in handle order.

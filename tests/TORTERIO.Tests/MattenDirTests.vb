@@ -12,9 +12,9 @@ Public Class MattenDirTests
         "ATTDEF block=DIR tag=RESULT_LENLL pos=0,0,0 text="""" height=1" & vbLf &
         "ATTDEF block=DIR tag=RESULT_LENLR pos=0,0,0 text="""" height=1" & vbLf
 
+    ' The text of the one attribute with this tag.
     Private Shared Function AttOf(dwg As String, tag As String) As String
-        Dim line = DrawingText.LinesOf(dwg, "ATTRIB").Single(Function(l) l.Contains(" tag=" & tag & " ") OrElse l.EndsWith(" tag=" & tag))
-        Return Text.RegularExpressions.Regex.Match(line, "text=(""[^""]*""|\S+)").Groups(1).Value.Trim(""""c)
+        Return DrawingText.Field(DrawingText.LinesOf(dwg, "ATTRIB").Single(Function(l) DrawingText.Field(l, "tag") = tag), "text")
     End Function
 
     <Fact>

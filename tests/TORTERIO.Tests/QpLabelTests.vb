@@ -38,16 +38,12 @@ Public Class QpLabelTests
         Dim res As New List(Of Dictionary(Of String, String))
         For Each ins In DrawingText.LinesOf(dwg, "INSERT").Where(Function(l) Field(l, "handle") <> "50" AndAlso Field(l, "handle") <> "51")
             Dim label As New Dictionary(Of String, String) From {{"pos", Field(ins, "pos")}}
-            For Each att In DrawingText.LinesOf(dwg, "ATTRIB").Where(Function(a) Field(a, "owner") = Field(ins, "handle"))
-                label(Field(att, "tag")) = Field(att, "text")
+            For Each attrib In DrawingText.LinesOf(dwg, "ATTRIB").Where(Function(a) Field(a, "owner") = Field(ins, "handle"))
+                label(Field(attrib, "tag")) = Field(attrib, "text")
             Next
             res.Add(label)
         Next
         Return res
-    End Function
-
-    Private Shared Function Field(line As String, key As String) As String
-        Return Regex.Match(line, " " & key & "=(""[^""]*""|\S*)").Groups(1).Value.Trim(""""c)
     End Function
 
     ' Picks the attributes to write and the options, then presses Start.

@@ -59,6 +59,18 @@ Friend Module DrawingText
         Return drawing.Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault(Function(l) l.Contains(" handle=" & handle & " "))
     End Function
 
+    ''' <summary>The value of key= in a line of a written-back drawing ("" when it has none).</summary>
+    Friend Function Field(line As String, key As String) As String
+        Dim v = Text.RegularExpressions.Regex.Match(line, " " & key & "=(""(?:[^""\\]|\\.)*""|\S*)").Groups(1).Value
+        If v.StartsWith("""") Then v = v.Substring(1, v.Length - 2).Replace("\""", """")
+        Return v
+    End Function
+
+    ''' <summary>The text of the attribute with this tag of the block reference with this handle.</summary>
+    Friend Function Att(drawing As String, owner As String, tag As String) As String
+        Return Field(LinesOf(drawing, "ATTRIB").Single(Function(l) Field(l, "owner") = owner AndAlso Field(l, "tag") = tag), "text")
+    End Function
+
     ''' <summary>The lines of a written-back drawing that start with this keyword.</summary>
     Friend Function LinesOf(drawing As String, keyword As String) As String()
         Return drawing.Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith(keyword & " ")).ToArray()

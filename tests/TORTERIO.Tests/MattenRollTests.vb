@@ -142,14 +142,27 @@ Public Class MattenRollTests
     End Sub
 
     <Fact>
-    Public Sub ProjectCurveToSurface_DrapesCurvesOnTheirLayer_ReportsOneOffTheSurface()
+    Public Sub ProjectCurveToSurface_DrapesCurvesAndArcsOnTheirLayer_ReportsOneOffTheSurface()
         Dim out = TestHost.Open(Drawing("LAYER name=Weg color=3" & vbLf & "LWPOLYLINE handle=40 layer=Weg pts=10,10;50,10" & vbLf &
-                                        "LINE handle=41 layer=Weg start=200,0,0 end=300,0,0"), "40 41")
+                                        "LINE handle=41 layer=Weg start=200,0,0 end=300,0,0" & vbLf &
+                                        "ARC handle=42 layer=Weg center=40,25,0 radius=10 start=0 end=3.14159265358979"), "40 41 42")
         ISHCT_Matten2.projectCurveToSurface("Hang")
-        Dim draped = DrawingText.LinesOf(TestHost.Saved(), "POLYLINE3D").Single()
-        Assert.StartsWith("POLYLINE3D handle=", draped)
-        Assert.Contains(" layer=Weg pts=10,10,98.5;", draped)
-        Assert.EndsWith(";50,10,94.5", draped)
+        Dim draped = DrawingText.LinesOf(TestHost.Saved(), "POLYLINE3D")
+        Assert.Equal(2, draped.Length)
+        Assert.StartsWith("POLYLINE3D handle=", draped(0))
+        Assert.Contains(" layer=Weg pts=10,10,98.5;", draped(0))
+        Assert.EndsWith(";50,10,94.5", draped(0))
         Assert.Contains("Error: Objekte kann nicht projiziert werden (Handle: '41')", out.ToString())
+        ' The arc's polyline runs from its start (50,25) over its top to its end (30,25).
+        Assert.Contains(" layer=Weg pts=", draped(1))
+        Dim pts = DrawingText.Field(draped(1), "pts").Split(";"c).Select(Function(v) v.Split(","c).Select(Function(c) Double.Parse(c, Globalization.CultureInfo.InvariantCulture)).ToArray()).
+            Select(Function(c) New Point3d(c(0), c(1), c(2))).ToArray()
+        Assert.InRange(pts(0).DistanceTo(New Point3d(50, 25, 93.75)), 0, 0.000001)
+        Assert.InRange(pts.Last().DistanceTo(New Point3d(30, 25, 95.75)), 0, 0.000001)
+        Assert.Contains(pts, Function(q) q.DistanceTo(New Point3d(40, 35, 94.25)) < 0.01)
+        Assert.All(pts, Sub(q)
+                            Assert.InRange(New Point3d(q.X, q.Y, 0).DistanceTo(New Point3d(40, 25, 0)), 9.999, 10.001)
+                            Assert.Equal(100 - 0.1 * q.X - 0.05 * q.Y, q.Z, 3)
+                        End Sub)
     End Sub
 End Class

@@ -555,7 +555,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         Public Overridable Function GetGeCurve() As Curve3d
-            Return New Curve3d(Pts(), IsClosedPath)
+            Return New Curve3d(Pts(), IsClosedPath, AddressOf ToPoly)
         End Function
 
         Public Overrides Sub TransformBy(transform As Matrix3d)

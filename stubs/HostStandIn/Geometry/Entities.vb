@@ -92,17 +92,19 @@ Namespace Autodesk.AutoCAD.Geometry
         End Sub
     End Class
 
-    ' A 3D curve made of straight segments through its vertices; the parameter of vertex i is i
-    ' (the same parameters as the database curve it comes from).
+    ' A 3D curve made of straight segments through its vertices. Its parameters are those of the
+    ' database curve it comes from: toPoly maps them to the vertex index (vertex i at i).
     Public Class Curve3d
         Inherits Entity3d
 
         Private ReadOnly mPts As List(Of Point3d)
         Private ReadOnly mClosed As Boolean
+        Private ReadOnly mToPoly As Func(Of Double, Double)
 
-        Friend Sub New(pts As IEnumerable(Of Point3d), closed As Boolean)
+        Friend Sub New(pts As IEnumerable(Of Point3d), closed As Boolean, toPoly As Func(Of Double, Double))
             mPts = pts.ToList()
             mClosed = closed
+            mToPoly = toPoly
         End Sub
 
         ' Points at fromParam, at every vertex strictly between and at toParam (straight
@@ -110,8 +112,9 @@ Namespace Autodesk.AutoCAD.Geometry
         ' outside the curve are clamped to its ends.
         Public Function GetNewSamplePoints(fromParam As Double, toParam As Double, approxEps As Double) As PointOnCurve3d()
             Dim endParam = HostStandIn.PolyMath.EndParam(mPts, mClosed)
-            Dim a = Math.Max(0, Math.Min(endParam, Math.Min(fromParam, toParam)))
-            Dim b = Math.Max(0, Math.Min(endParam, Math.Max(fromParam, toParam)))
+            Dim f = mToPoly(fromParam), t = mToPoly(toParam)
+            Dim a = Math.Max(0, Math.Min(endParam, Math.Min(f, t)))
+            Dim b = Math.Max(0, Math.Min(endParam, Math.Max(f, t)))
             Dim res As New List(Of PointOnCurve3d)
             res.Add(New PointOnCurve3d(Me, a))
             For i = CInt(Math.Floor(a)) + 1 To CInt(Math.Ceiling(b)) - 1
@@ -121,8 +124,9 @@ Namespace Autodesk.AutoCAD.Geometry
             Return res.ToArray()
         End Function
 
-        Friend Function PointAt(param As Double) As Point3d
-            Return HostStandIn.PolyMath.PointAtParam(mPts, mClosed, param)
+        ' Point at a vertex-index parameter.
+        Friend Function PointAt(polyParam As Double) As Point3d
+            Return HostStandIn.PolyMath.PointAtParam(mPts, mClosed, polyParam)
         End Function
     End Class
 
@@ -130,11 +134,9 @@ Namespace Autodesk.AutoCAD.Geometry
         Inherits Entity3d
 
         Private ReadOnly mPoint As Point3d
-        Friend ReadOnly Parameter As Double
 
-        Friend Sub New(curve As Curve3d, param As Double)
-            Parameter = param
-            mPoint = curve.PointAt(param)
+        Friend Sub New(curve As Curve3d, polyParam As Double)
+            mPoint = curve.PointAt(polyParam)
         End Sub
 
         Public Function GetPoint() As Point3d

@@ -36,6 +36,7 @@ Partial Class F_Civil_AcQplFlatten
         Me.TTMain = New System.Windows.Forms.ToolTip(Me.components)
         Me.COMB_CivilAchsen = New System.Windows.Forms.ComboBox()
         Me.COMB_QpLinGruppen = New System.Windows.Forms.ComboBox()
+        Me.LST_Dgms = New System.Windows.Forms.ListBox()
         Me.TXT_DgmTemp_Prefix = New System.Windows.Forms.TextBox()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.Panel5 = New System.Windows.Forms.Panel()
@@ -58,6 +59,7 @@ Partial Class F_Civil_AcQplFlatten
         Me.Panel11.SuspendLayout()
         Me.Panel3.SuspendLayout()
         Me.Panel4.SuspendLayout()
+        Me.Panel7.SuspendLayout()
         Me.SuspendLayout()
         '
         'StatBar
@@ -303,11 +305,23 @@ Partial Class F_Civil_AcQplFlatten
         Me.Panel7.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Panel7.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Panel7.Controls.Add(Me.LST_Dgms)
         Me.Panel7.Location = New System.Drawing.Point(144, 65)
         Me.Panel7.Margin = New System.Windows.Forms.Padding(1)
         Me.Panel7.Name = "Panel7"
         Me.Panel7.Size = New System.Drawing.Size(593, 78)
         Me.Panel7.TabIndex = 21
+        '
+        'LST_Dgms
+        '
+        Me.LST_Dgms.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.LST_Dgms.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.LST_Dgms.Enabled = False
+        Me.LST_Dgms.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LST_Dgms.IntegralHeight = False
+        Me.LST_Dgms.Name = "LST_Dgms"
+        Me.LST_Dgms.TabIndex = 0
+        Me.TTMain.SetToolTip(Me.LST_Dgms, "Liste der DGMs, die die Querprofillinien-Gruppe abtastet")
         '
         'Panel4
         '
@@ -358,6 +372,7 @@ Partial Class F_Civil_AcQplFlatten
         Me.Panel11.ResumeLayout(False)
         Me.Panel3.ResumeLayout(False)
         Me.Panel4.ResumeLayout(False)
+        Me.Panel7.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -382,6 +397,7 @@ Partial Class F_Civil_AcQplFlatten
     Friend WithEvents Panel7 As Panel
     Friend WithEvents Panel4 As Panel
     Friend WithEvents COMB_QpLinGruppen As ComboBox
+    Friend WithEvents LST_Dgms As ListBox
     Friend WithEvents Label1 As Label
     Friend WithEvents Label2 As Label
     Friend WithEvents Panel5 As Panel

@@ -99,7 +99,35 @@ Public Class F_Civil_AcQplFlatten
         Return success
     End Function
     Private Function getDgmsFromQPlinGroup(ByVal AchsName As String, ByVal QPLinGrpName As String) As Boolean
+        Dim success As Boolean = False
 
+        ' Cleared outside the Try, as the group list is, so DGMs of the previous group never remain.
+        Me.LST_Dgms.Items.Clear()
+        Dim TrAct As Transaction = Nothing
+        Try
+            TrAct = ISHAT_AcadFunctions.ISHAT_getActiveAcadDoc.TransactionManager.StartTransaction()
+            Dim AchsObj As Autodesk.Civil.DatabaseServices.Alignment = ISHCT_CivilFunctions.ISHCT_getAchse(ISHCT_CivilFunctions.ISHCT_getCivilDoc(), TrAct, AchsName)
+            ' The placeholder of an axis without groups names no group, so no DGM is listed for it.
+            Dim QpLinGruppe As Autodesk.Civil.DatabaseServices.SampleLineGroup = ISHCT_CivilFunctions.ISHCT_getQpLinGruppe(TrAct, AchsObj, QPLinGrpName)
+            If QpLinGruppe IsNot Nothing Then
+                For Each Source As Autodesk.Civil.DatabaseServices.SectionSource In QpLinGruppe.GetSectionSources()
+                    Dim Dgm As Autodesk.Civil.DatabaseServices.Surface = TryCast(TrAct.GetObject(Source.SourceId, OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Surface)
+                    If Source.IsSampled AndAlso Dgm IsNot Nothing Then Me.LST_Dgms.Items.Add(Dgm.Name)
+                Next
+            End If
+            success = Me.LST_Dgms.Items.Count > 0
+            If Not success Then Me.LST_Dgms.Items.Add("<keine DGMs in QP-Liniengruppe>")
+
+        Catch ex As Exception
+            success = False
+            ISHAT_AcadFunctions.ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQplFlatten.getDgmsFromQPlinGroup'" & vbCrLf & ex.Message, True)
+        Finally
+            If TrAct IsNot Nothing Then TrAct.Dispose()
+        End Try
+        ' As with the group list, the placeholder stays visible but disabled.
+        Me.LST_Dgms.Enabled = success
+
+        Return success
     End Function
 
 

@@ -561,7 +561,9 @@ Public Class TORTERIO_CivilTools_Load
             End If
         End Sub
 
-        Shared Sub ISHCT_AcQpFlatten()
+        <CommandMethod("ISHCT_AcQpFlatten", CommandFlags.Modal Or CommandFlags.Session Or CommandFlags.NoBlockEditor Or
+                      CommandFlags.NoPaperSpace)>
+        Public Shared Sub ISHCT_AcQpFlatten()
             Dim frmqpflatten As F_Civil_AcQplFlatten = Nothing
             Try
                 frmqpflatten = New F_Civil_AcQplFlatten

@@ -32,28 +32,40 @@ Public Class StyleCommandTests
     End Sub
 
     <Fact>
-    Public Sub AcQpFlatten_ListsTheAlignmentsAndTheSampleLineGroupsOfTheChosenOne()
+    Public Sub AcQpFlatten_ListsTheAlignmentsTheSampleLineGroupsOfTheChosenOneAndTheSurfacesTheGroupSamples()
+        Const Tri As String = " pts=0,0,0;10,0,0;0,10,0" & vbLf
         TestHost.Open(
             "ALIGNMENT handle=10 name=Achse1 start=0 pts=0,0;100,0" & vbLf &
             "ALIGNMENT handle=11 name=Achse2 start=0 pts=0,50;100,50" & vbLf &
-            "SAMPLELINEGROUP handle=12 name=QP-A alignment=10" & vbLf &
-            "SAMPLELINEGROUP handle=13 name=QP-B alignment=10")
+            "TINSURFACE handle=14 name=Urgelände" & Tri & "TINSURFACE handle=15 name=Planum" & Tri & "TINSURFACE handle=16 name=Aushub" & Tri &
+            "SAMPLELINEGROUP handle=12 name=QP-A alignment=10 sources=14;16" & vbLf &
+            "SAMPLELINEGROUP handle=13 name=QP-B alignment=10 sources=15")
         Dim alignments As String() = Nothing, groups1 As String() = Nothing, groups2 As String() = Nothing
-        Dim enabled2 As Boolean = True
+        Dim dgmsA As String() = Nothing, dgmsB As String() = Nothing, dgms2 As String() = Nothing
+        Dim enabled2 As Boolean = True, dgmsEnabled2 As Boolean = True
         TestHost.WhenShown(Of F_Civil_AcQplFlatten)(
             Sub(dlg)
                 alignments = dlg.COMB_CivilAchsen.Items.Cast(Of String).ToArray()
                 groups1 = dlg.COMB_QpLinGruppen.Items.Cast(Of String).ToArray()
+                dgmsA = dlg.LST_Dgms.Items.Cast(Of String).ToArray()
+                dlg.COMB_QpLinGruppen.SelectedIndex = 1
+                dgmsB = dlg.LST_Dgms.Items.Cast(Of String).ToArray()
                 dlg.COMB_CivilAchsen.SelectedIndex = 1
                 groups2 = dlg.COMB_QpLinGruppen.Items.Cast(Of String).ToArray()
                 enabled2 = dlg.COMB_QpLinGruppen.Enabled
+                dgms2 = dlg.LST_Dgms.Items.Cast(Of String).ToArray()
+                dgmsEnabled2 = dlg.LST_Dgms.Enabled
                 dlg.Close()
             End Sub)
-        TORTERIO_CivilTools_Load.CivilToolsCommands.ISHCT_AcQpFlatten()
+        HostStandIn.Host.RunCommand("ISHCT_AcQpFlatten")
         Assert.Equal({"Achse1", "Achse2"}, alignments)
         Assert.Equal({"QP-A", "QP-B"}, groups1)
+        Assert.Equal({"Urgelände", "Aushub"}, dgmsA)
+        Assert.Equal({"Planum"}, dgmsB)
         Assert.Equal({"<keine QP-Liniengruppen an Achse>"}, groups2)
         Assert.False(enabled2)
+        Assert.Equal({"<keine DGMs in QP-Liniengruppe>"}, dgms2)
+        Assert.False(dgmsEnabled2)
     End Sub
 
     <Fact>

@@ -207,11 +207,13 @@ Namespace Autodesk.Civil.DatabaseServices
         End Sub
     End Class
 
+    ' A sample line group of an alignment; "sources" lists the handles of the surfaces it samples.
     <DwgKind("SAMPLELINEGROUP", DxfName:="AECC_SAMPLE_LINE_GROUP")>
     Public NotInheritable Class SampleLineGroup
         Inherits GeoEntity
 
         Private mAlignment As AcDb.ObjectId
+        Private mSources As New List(Of AcDb.ObjectId)
 
         Friend Sub New()
         End Sub
@@ -227,14 +229,39 @@ Namespace Autodesk.Civil.DatabaseServices
             Return New AcDb.ObjectIdCollection(Dependents(Of SampleLine)(Function(s) s.GroupId).OrderBy(Function(s) s.Station).ThenBy(Function(s) s.Handle.Value).Select(Function(s) s.ObjectId).ToArray())
         End Function
 
+        ' Every surface of the drawing is a source the group can sample; those in "sources" are sampled.
+        Public Function GetSectionSources() As SectionSourceCollection
+            Return New SectionSourceCollection(CivilIds.Of(Of Surface)(Database).Select(Function(id) New SectionSource(id, mSources.Contains(id))).ToList())
+        End Function
+
         Protected Friend Overrides Sub WriteTo(r As DwgRecord)
             MyBase.WriteTo(r)
             r.Put("alignment", mAlignment)
+            If mSources.Count > 0 Then r.Put("sources", mSources)
         End Sub
 
         Protected Friend Overrides Sub ReadFrom(r As DwgRecord)
             MyBase.ReadFrom(r)
             mAlignment = r.Ref("alignment")
+            mSources = r.Refs("sources")
+        End Sub
+    End Class
+
+    Public NotInheritable Class SectionSourceCollection
+        Inherits ObjectModel.ReadOnlyCollection(Of SectionSource)
+
+        Friend Sub New(sources As IList(Of SectionSource))
+            MyBase.New(sources)
+        End Sub
+    End Class
+
+    Public NotInheritable Class SectionSource
+        Public ReadOnly Property SourceId As AcDb.ObjectId
+        Public ReadOnly Property IsSampled As Boolean
+
+        Friend Sub New(id As AcDb.ObjectId, sampled As Boolean)
+            SourceId = id
+            IsSampled = sampled
         End Sub
     End Class
 

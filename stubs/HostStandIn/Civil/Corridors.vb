@@ -464,12 +464,12 @@ Namespace Autodesk.Civil.DatabaseServices
 
         Protected Friend Overrides Sub WriteTo(r As DwgRecord)
             MyBase.WriteTo(r)
-            r.Put("points", PointIds.Select(Function(id) id.Handle.Value.ToString("X")).ToList())
+            r.Put("points", PointIds)
         End Sub
 
         Protected Friend Overrides Sub ReadFrom(r As DwgRecord)
             MyBase.ReadFrom(r)
-            PointIds = r.Strs("points").Where(Function(s) s.Trim() <> "").Select(Function(s) New AcDb.ObjectId(r.Db, Long.Parse(s.Trim(), Globalization.NumberStyles.HexNumber))).ToList()
+            PointIds = r.Refs("points")
         End Sub
     End Class
 

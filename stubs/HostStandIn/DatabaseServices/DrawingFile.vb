@@ -100,6 +100,11 @@ Namespace HostStandIn
             Return New ObjectId(Db, h)
         End Function
 
+        ' A list of handles in hex -> their ids in the same database.
+        Public Function Refs(key As String) As List(Of ObjectId)
+            Return Strs(key).Where(Function(s) s.Trim() <> "").Select(Function(s) New ObjectId(Db, Long.Parse(s.Trim(), NumberStyles.HexNumber, Inv))).ToList()
+        End Function
+
         Friend Function HandleValue(key As String) As Long
             Dim s = Str(key).Trim()
             If s = "" Then Return 0
@@ -123,6 +128,7 @@ Namespace HostStandIn
             If TypeOf value Is [Enum] Then Return Convert.ToInt64(value, Inv).ToString(Inv)
             If TypeOf value Is IEnumerable(Of Point3d) Then Return String.Join(";", CType(value, IEnumerable(Of Point3d)).Select(Function(p) FormatPt(p)))
             If TypeOf value Is IEnumerable(Of Double) Then Return String.Join(";", CType(value, IEnumerable(Of Double)).Select(Function(d) FormatDbl(d)))
+            If TypeOf value Is IEnumerable(Of ObjectId) Then Return String.Join(";", CType(value, IEnumerable(Of ObjectId)).Select(Function(id) id.HandleValue.ToString("X")))
             If TypeOf value Is IEnumerable(Of String) Then Return String.Join(";", CType(value, IEnumerable(Of String)).Select(Function(s) Escape(s, ";")))
             Return Convert.ToString(value, Inv)
         End Function

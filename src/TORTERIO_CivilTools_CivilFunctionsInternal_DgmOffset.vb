@@ -202,7 +202,8 @@ Public Class TORTERIO_CivilTools_CivilFunctionsInternal_DgmOffset
             Dim Face As New Autodesk.AutoCAD.DatabaseServices.Face(pPnt1.Pnt, pPnt2.Pnt, pPnt3.Pnt, True, True, True, True)
             Dim Solid As New Solid3d()
             Dim SweepOptions As New SweepOptions()
-            Solid.CreateExtrudedSolid(Face, Normal, SweepOptions)
+            Solid.CreateExtrudedSolid(Face, Normal * Dist, SweepOptions)
+            Face.Dispose()
             Return Solid
         End Function
 
@@ -303,6 +304,7 @@ Public Class TORTERIO_CivilTools_CivilFunctionsInternal_DgmOffset
             Next
         Catch ex As Exception
             ISHAT_AcadFunctions.ISHAT_SendMessage("Unbekannter Fehler bei Normalen-Testausgabe" & vbCrLf & ex.Message, True)
+            retOK = False
         Finally
             If AcDocLock IsNot Nothing Then
                 AcDocLock.Dispose()

@@ -804,7 +804,7 @@ Public Class TORTERIO_CivilTools_Load
                     ' Commit also runs when nothing was selected, which ends the transaction.
                     actrx.Commit()
                 Catch ex As System.Exception
-
+                    ISHAT_SendMessage("Unbekannter Fehler" & vbCrLf & ex.Message, True)
                 Finally
                     If actrx IsNot Nothing Then
                         actrx.Dispose()
@@ -901,10 +901,12 @@ Public Class TORTERIO_CivilTools_Load
                     End While
 
                     ' A single transaction covers the whole drawing. If anything throws before
-                    ' Commit, Dispose in Finally aborts it and every change is discarded.
+                    ' Commit, Dispose in Finally aborts it and every change is discarded, so none
+                    ' is counted.
                     actrx.Commit()
                 Catch ex As System.Exception
-
+                    ISHAT_SendMessage("Unbekannter Fehler, keine Objekte geändert" & vbCrLf & ex.Message, True)
+                    modCount = 0
                 Finally
                     If actrx IsNot Nothing Then
                         actrx.Dispose()
@@ -963,9 +965,10 @@ Public Class TORTERIO_CivilTools_Load
 
                                 If haType Like "AEC*" Then
                                     Dim haLayObj As DBObject = actrx.GetObject(haID, OpenMode.ForRead)
-                                    ' Only objects that carry some XData can hold a mark. Others
-                                    ' are skipped without reading.
-                                    If haLayObj.XData Is Nothing Then
+                                    ' Only Civil objects that carry some XData can hold a mark.
+                                    ' Others (AEC base objects among them) are skipped without
+                                    ' reading.
+                                    If haLayObj.XData Is Nothing OrElse TypeOf haLayObj IsNot Autodesk.Civil.DatabaseServices.DBObject Then
 
                                     Else
                                         Dim aName As String = CType(haLayObj, Autodesk.Civil.DatabaseServices.DBObject).Name
@@ -1000,7 +1003,7 @@ Public Class TORTERIO_CivilTools_Load
 
                     actrx.Commit()
                 Catch ex As System.Exception
-
+                    ISHAT_SendMessage("Unbekannter Fehler, Suche unvollständig" & vbCrLf & ex.Message, True)
                 Finally
                     If actrx IsNot Nothing Then
                         actrx.Dispose()

@@ -110,4 +110,13 @@ Public Class StyleCommandTests
         Assert.Single(lines)
         Assert.StartsWith("         2...Standard|||AECC_LABEL_STYLE|||" & Environment.UserName, lines(0))
     End Sub
+
+    <Fact>
+    Public Sub FindModifications_PassesOverAnAecObjectThatIsNoCivilObject()
+        Dim out = TestHost.Open("AECOBJECT handle=30 xdata=""MAP_OD|1000:frei""" & vbLf & Styles)
+        RunBehindCheck("runDecCharToComma")
+        RunBehindCheck("runDecCharToComma_FindModifications")
+        Assert.Contains("Modifications found: 2", out.ToString())
+        File.Delete(Regex.Match(out.ToString(), "Result: (.*\.txt)").Groups(1).Value)
+    End Sub
 End Class

@@ -24,6 +24,15 @@ Namespace Autodesk.Aec.DatabaseServices
         End Function
     End Class
 
+    ' An AEC object that is no Civil object (the drawing's AEC settings): its handle and XData only.
+    <DwgKind("AECOBJECT", DxfName:="AEC_VARS_DWG_SETUP")>
+    Public NotInheritable Class DBObject
+        Inherits AcDb.DBObject
+
+        Friend Sub New()
+        End Sub
+    End Class
+
 End Namespace
 
 Namespace HostStandIn

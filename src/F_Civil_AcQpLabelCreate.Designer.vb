@@ -336,12 +336,12 @@ Partial Class F_Civil_AcQpLabelCreate
         '
         Me.TXT_AttDistOnPolyDecPlaces.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.TXT_AttDistOnPolyDecPlaces.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.TXT_AttDistOnPolyDecPlaces.DataBindings.Add(New System.Windows.Forms.Binding("Text", My.MySettings.Default, "AttDistAlignment_DecPlaces", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
+        Me.TXT_AttDistOnPolyDecPlaces.DataBindings.Add(New System.Windows.Forms.Binding("Text", My.MySettings.Default, "AttDistOnPoly_DecPlaces", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
         Me.TXT_AttDistOnPolyDecPlaces.Location = New System.Drawing.Point(552, 151)
         Me.TXT_AttDistOnPolyDecPlaces.Name = "TXT_AttDistOnPolyDecPlaces"
         Me.TXT_AttDistOnPolyDecPlaces.Size = New System.Drawing.Size(29, 20)
         Me.TXT_AttDistOnPolyDecPlaces.TabIndex = 44
-        Me.TXT_AttDistOnPolyDecPlaces.Text = My.MySettings.Default.AttDistAlignment_DecPlaces
+        Me.TXT_AttDistOnPolyDecPlaces.Text = My.MySettings.Default.AttDistOnPoly_DecPlaces
         Me.TXT_AttDistOnPolyDecPlaces.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         Me.TTMain.SetToolTip(Me.TXT_AttDistOnPolyDecPlaces, "Anzahl der Dezimalstellen - Höhenangabe")
         '

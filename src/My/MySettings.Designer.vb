@@ -164,6 +164,18 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("2")>  _
+        Public Property AttDistOnPoly_DecPlaces() As String
+            Get
+                Return CType(Me("AttDistOnPoly_DecPlaces"),String)
+            End Get
+            Set
+                Me("AttDistOnPoly_DecPlaces") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("")>  _
         Public Property LastSel_AttHoehe() As String
             Get

@@ -107,6 +107,21 @@ Public Class QpLabelTests
     End Sub
 
     <Fact>
+    Public Sub PlLabelCreate_PolylineDistanceDecimals_AreKeptApartFromTheAlignmentDistanceDecimals()
+        ' Both decimals are set in one run; the next run opens with them as the user left them.
+        Dim out = TestHost.Open(Drawing, "40", "40")
+        Run("ISHCT_AcPlLabelCreate",
+            Sub(dlg)
+                dlg.TXT_AttDistOnPolyDecPlaces.Text = "3"
+                dlg.TXT_AttDistToAlignmentDecPlaces.Text = "1"
+                dlg.CMD_SelectPolylines.PerformClick()
+            End Sub, "", "", "", "", "", "PDIST", "")
+        Run("ISHCT_AcPlLabelCreate", Sub(dlg) dlg.CMD_SelectPolylines.PerformClick(), "", "", "", "", "", "PDIST", "")
+        Assert.Contains("Erstellung der Labels abgeschlossen", out.ToString())
+        Assert.Equal({"0,000", "20,000", "30,000"}, LabelsOf(TestHost.Saved()).Skip(3).Select(Function(l) l("PDIST")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub NoPolylinePicked_NothingIsLabelled_AndTheEarlierLabelsStay()
         Dim out = TestHost.Open(Drawing)
         Run("ISHCT_AcPlLabelCreate", Sub(dlg) dlg.CHK_DeletePreviousObjects.Checked = True, "H", "", "", "", "NR", "", "")

@@ -655,8 +655,6 @@ Public Class F_Civil_AcQpLabelCreate
 
                     For Each selId As ObjectId In pPrevSelectedObjectIDs
                         If selId.IsValid = True AndAlso selId.IsErased = False Then
-                            pPrevSelectedObjectIDs.Add(selId)
-
                             '--- Objekte im grafischen Fenster unhighlighten
                             CType(acTrans.GetObject(selId, OpenMode.ForRead), Entity).Unhighlight()
                         End If

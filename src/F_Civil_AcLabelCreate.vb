@@ -388,6 +388,7 @@ Public Class F_Civil_AcLabelCreate
 
         Catch ex As Exception
             MsgBox("Error: " & ex.Message, MsgBoxStyle.ApplicationModal)
+            isValid = False
         Finally
             ' If an exception left the transaction uncommitted, disposing it here aborts it. All
             ' labels and deletions of this run are then dropped together.

@@ -332,9 +332,10 @@ Public Class F_Civil_AcPkLabelCreate
         My.Settings.Save()
         If COMB_CivilAchsen.Text.Length = 0 Then
             ISHAT_SendMessage("kein Achse angegeben", True)
-        ElseIf COMB_QpLinGruppen.Text.Length = 0 Then
+        ElseIf COMB_QpLinGruppen.Text.Length = 0 OrElse (CHK_LabelOnSections.Checked AndAlso COMB_QpLinGruppen.Enabled = False) Then
+            ' A disabled combo shows only the placeholder; the group is read only for labels at sections.
             ISHAT_SendMessage("keine Querprofilliniengruppe angegeben", True)
-        ElseIf COMB_CivilCorridors.Text.Length = 0 Then
+        ElseIf COMB_CivilCorridors.Text.Length = 0 OrElse COMB_CivilCorridors.Enabled = False Then
             ISHAT_SendMessage("kein Profilkörper angegeben", True)
         ElseIf COMB_BlockNames.Text.Length = 0 Then
             ISHAT_SendMessage("kein Blockname angegeben", True)

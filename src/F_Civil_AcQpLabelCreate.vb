@@ -448,7 +448,8 @@ Public Class F_Civil_AcQpLabelCreate
         '--- Prüfungen durchführen und abbrechen, wenn Angaben fehlen
         If Me.COMB_CivilAchsen.Text.Length = 0 Then
             Call ISHAT_AcadFunctions.ISHAT_SendMessage("kein Achse angegeben", True)
-        ElseIf pIsInitializedForPolyPoints = False AndAlso Me.COMB_QpLinGruppen.Text.Length = 0 Then
+        ElseIf pIsInitializedForPolyPoints = False AndAlso (Me.COMB_QpLinGruppen.Text.Length = 0 OrElse (Me.COMB_QpLinGruppen.Enabled = False AndAlso (Me.CHK_LabelOnInterval.Checked OrElse Me.CHK_LabelOnVertizes.Checked OrElse Me.CHK_LabelOnBreaklineIntersections.Checked))) Then
+            ' A disabled combo shows only the placeholder; the group is read only for the labels at sample lines.
             Call ISHAT_AcadFunctions.ISHAT_SendMessage("keine Querprofilliniengruppe angegeben", True)
         ElseIf pIsInitializedForPolyPoints = False AndAlso Me.COMB_CivilDGMs.Text.Length = 0 Then
             Call ISHAT_AcadFunctions.ISHAT_SendMessage("kein DGM angegeben", True)

@@ -27,6 +27,7 @@ Public Class F_Civil_IntPntCreate
         ' The offset is shown with "." because the KeyPress filter of TXT_DeltaHeight accepts no
         ' comma.
         Me.TXT_DeltaHeight.Text = pLastDeltaZ.ToString.Replace(",", ".")
+        Me.TXT_CivilPointDescription.Text = pLastPointDescription
 
         Dim bolContinue As Boolean = True
 
@@ -299,7 +300,7 @@ Public Class F_Civil_IntPntCreate
             End If
 
         Catch ex As Exception
-
+            ISHAT_AcadFunctions.ISHAT_SendMessage("Unbekannter Fehler aufgetreten:" & Chr(13) & Chr(10) & ex.Message, True)
         Finally
             ' The collection is released in every case, even when the run stopped early.
             If oIntPnts IsNot Nothing Then

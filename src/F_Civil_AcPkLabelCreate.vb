@@ -299,9 +299,10 @@ Public Class F_Civil_AcPkLabelCreate
                     End If
                 End If
             Catch ex As Exception
-                ' Errors go only to debug output. The code list keeps whatever was added before
+                ' The error is shown to the user. The code list keeps whatever was added before
                 ' the failure.
                 Debug.Print("Error selecting codes from corridor")
+                ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcPkLabelCreate.COMB_CivilCorridors_SelectedIndexChanged'" & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & ex.Message, True)
             End Try
         Finally
             If BlockTransaction IsNot Nothing Then

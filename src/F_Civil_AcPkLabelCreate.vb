@@ -299,9 +299,10 @@ Public Class F_Civil_AcPkLabelCreate
                     End If
                 End If
             Catch ex As Exception
-                ' Errors go only to debug output. The code list keeps whatever was added before
+                ' The error is shown to the user. The code list keeps whatever was added before
                 ' the failure.
                 Debug.Print("Error selecting codes from corridor")
+                ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcPkLabelCreate.COMB_CivilCorridors_SelectedIndexChanged'" & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & ex.Message, True)
             End Try
         Finally
             If BlockTransaction IsNot Nothing Then
@@ -332,9 +333,10 @@ Public Class F_Civil_AcPkLabelCreate
         My.Settings.Save()
         If COMB_CivilAchsen.Text.Length = 0 Then
             ISHAT_SendMessage("kein Achse angegeben", True)
-        ElseIf COMB_QpLinGruppen.Text.Length = 0 Then
+        ElseIf COMB_QpLinGruppen.Text.Length = 0 OrElse (CHK_LabelOnSections.Checked AndAlso COMB_QpLinGruppen.Enabled = False) Then
+            ' A disabled combo shows only the placeholder; the group is read only for labels at sections.
             ISHAT_SendMessage("keine Querprofilliniengruppe angegeben", True)
-        ElseIf COMB_CivilCorridors.Text.Length = 0 Then
+        ElseIf COMB_CivilCorridors.Text.Length = 0 OrElse COMB_CivilCorridors.Enabled = False Then
             ISHAT_SendMessage("kein Profilkörper angegeben", True)
         ElseIf COMB_BlockNames.Text.Length = 0 Then
             ISHAT_SendMessage("kein Blockname angegeben", True)

@@ -448,7 +448,8 @@ Public Class F_Civil_AcQpLabelCreate
         '--- Prüfungen durchführen und abbrechen, wenn Angaben fehlen
         If Me.COMB_CivilAchsen.Text.Length = 0 Then
             Call ISHAT_AcadFunctions.ISHAT_SendMessage("kein Achse angegeben", True)
-        ElseIf pIsInitializedForPolyPoints = False AndAlso Me.COMB_QpLinGruppen.Text.Length = 0 Then
+        ElseIf pIsInitializedForPolyPoints = False AndAlso (Me.COMB_QpLinGruppen.Text.Length = 0 OrElse (Me.COMB_QpLinGruppen.Enabled = False AndAlso (Me.CHK_LabelOnInterval.Checked OrElse Me.CHK_LabelOnVertizes.Checked OrElse Me.CHK_LabelOnBreaklineIntersections.Checked))) Then
+            ' A disabled combo shows only the placeholder; the group is read only for the labels at sample lines.
             Call ISHAT_AcadFunctions.ISHAT_SendMessage("keine Querprofilliniengruppe angegeben", True)
         ElseIf pIsInitializedForPolyPoints = False AndAlso Me.COMB_CivilDGMs.Text.Length = 0 Then
             Call ISHAT_AcadFunctions.ISHAT_SendMessage("kein DGM angegeben", True)
@@ -655,8 +656,6 @@ Public Class F_Civil_AcQpLabelCreate
 
                     For Each selId As ObjectId In pPrevSelectedObjectIDs
                         If selId.IsValid = True AndAlso selId.IsErased = False Then
-                            pPrevSelectedObjectIDs.Add(selId)
-
                             '--- Objekte im grafischen Fenster unhighlighten
                             CType(acTrans.GetObject(selId, OpenMode.ForRead), Entity).Unhighlight()
                         End If

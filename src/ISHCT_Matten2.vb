@@ -227,6 +227,8 @@ Partial Public Class ISHCT_Matten2
 					ResultIds = getResultItemsByBaseBlocks(AcadDoc, TrAct, BaseItems)
 
 				Catch ex As Exception
+					MsgBox("Fehler bei Rollenknick (Rolle lesen)" & vbCrLf & ex.Message, MsgBoxStyle.Critical)
+					bOK = False
 				Finally
 					If TrAct IsNot Nothing Then
 						TrAct.Dispose()
@@ -263,6 +265,8 @@ Partial Public Class ISHCT_Matten2
 				TrAct.Commit()
 
 			Catch ex As Exception
+				MsgBox("Fehler bei Rollenknick (alte Ergebnisse löschen)" & vbCrLf & ex.Message, MsgBoxStyle.Critical)
+				bOK = False
 			Finally
 				If TrAct IsNot Nothing Then
 					TrAct.Dispose()
@@ -275,8 +279,10 @@ Partial Public Class ISHCT_Matten2
 			End Try
 
 			' createPolysByBlock runs with the roll's base block as the pickfirst selection.
-			AcadDoc.Editor.SetImpliedSelection(New ObjectId() {RollItem.pBlRefID})
-			createPolysByBlock(Nothing)
+			If bOK Then
+				AcadDoc.Editor.SetImpliedSelection(New ObjectId() {RollItem.pBlRefID})
+				createPolysByBlock(Nothing)
+			End If
 		End If
 	End Sub
 

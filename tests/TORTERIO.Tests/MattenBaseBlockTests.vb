@@ -191,4 +191,25 @@ Public Class MattenBaseBlockTests
         Assert.Equal("GE ... GERADE IN BLOCKRICHTUNG", Att(dwg, Field(blk, "handle"), "TYPE"))
         Assert.NotNull(DrawingText.LineOf(dwg, "40"))
     End Sub
+
+    <Fact>
+    Public Sub CreateBaseBlockAsBreak_OnARollWhoseBaseBlockIsErased_StopsWithAMessageAndChangesNothing()
+        Dim out = TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
+                              "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
+                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64"),
+                      "20,49", "20,40")
+        OpenPalette()
+        Dim db = HostSession.ActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            tr.GetObject(db.GetObjectId(False, New Handle(&H40), 0), OpenMode.ForWrite).Erase()
+            tr.Commit()
+        End Using
+        ISHCT_Matten2.createBaseBlockAsBreak()
+        Dim dwg = TestHost.Saved()
+        Assert.Empty(NewBaseBlocks(dwg))
+        Assert.NotNull(DrawingText.LineOf(dwg, "60"))
+        Assert.Contains("Fehler bei Rollenknick (Rolle lesen)", out.ToString())
+    End Sub
 End Class

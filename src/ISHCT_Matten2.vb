@@ -240,8 +240,9 @@ Partial Public Class ISHCT_Matten2
 
 		If bOK Then
 			Dim BaseItem As myBaseBlockInfo = myBaseBlockInfo.getBaseItemWithDefaults()
-			' Any direction type other than GE… or KD… is replaced by "GE".
-			If Not BaseItem.DirectionType.StartsWith("GE") AndAlso Not BaseItem.DirectionType.StartsWith("KD") Then BaseItem.DirectionType = "GE"
+			' Any direction type other than GE… or KD… is replaced by "GE" for this block only; the
+			' field is set, so the stored default type stays.
+			If Not BaseItem.DirectionType.StartsWith("GE") AndAlso Not BaseItem.DirectionType.StartsWith("KD") Then BaseItem.pDirectionType = "GE"
 			InsertBaseBlockManually(BaseItem, PickPnt.ToArray())
 		End If
 

@@ -212,4 +212,20 @@ Public Class MattenBaseBlockTests
         Assert.NotNull(DrawingText.LineOf(dwg, "60"))
         Assert.Contains("Fehler bei Rollenknick (Rolle lesen)", out.ToString())
     End Sub
+
+    <Fact>
+    Public Sub CreateBaseBlockAsBreak_WithAnRlDefaultType_PlacesAGeBlockAndKeepsTheDefault()
+        TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
+                              "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
+                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64"),
+                      "20,49", "20,40")
+        OpenPalette()
+        TORTERIO.My.MySettings.Default.Matten_BaseBlockDefaults_DirectionType = "RL ... entlang bestehender Rollenlinie"
+        ISHCT_Matten2.createBaseBlockAsBreak()
+        Dim dwg = TestHost.Saved()
+        Assert.Equal("GE", Att(dwg, Field(NewBaseBlocks(dwg).Single(), "handle"), "TYPE"))
+        Assert.Equal("RL ... entlang bestehender Rollenlinie", TORTERIO.My.MySettings.Default.Matten_BaseBlockDefaults_DirectionType)
+    End Sub
 End Class

@@ -384,8 +384,12 @@ Partial Public Class ISHCT_Matten2
 								' Width is the 3D distance between the border start points, so a
 								' height difference widens it.
 								Dim RollWidth As Double = BorderFirst.StartPoint.DistanceTo(BorderSecond.StartPoint)
-								Dim DistFirst As Double = BorderFirst.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis).GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
-								Dim DistSecond As Double = BorderSecond.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis).GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
+								Dim ProjFirst As Curve = BorderFirst.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis)
+								Dim ProjSecond As Curve = BorderSecond.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis)
+								Dim DistFirst As Double = ProjFirst.GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
+								Dim DistSecond As Double = ProjSecond.GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
+								ProjFirst.Dispose()
+								ProjSecond.Dispose()
 
 								If DistFirst < RollWidth AndAlso DistSecond < RollWidth Then
 									RetColl.Add(RollBlRef.ObjectId)

@@ -77,7 +77,10 @@ Partial Public Class ISHCT_Matten2
                     Catch exPath As Exception
                         PathCurve = Nothing
                     Finally
-                        If PathCurve Is Nothing Then ISHAT_AcadFunctions.ISHAT_SendMessage("Pfadlinie kann nicht gefunden werden", True)
+                        If PathCurve Is Nothing Then
+                            ISHAT_AcadFunctions.ISHAT_SendMessage("Pfadlinie kann nicht gefunden werden", True)
+                            IsOK = False
+                        End If
                     End Try
                 Else
                     ISHAT_AcadFunctions.ISHAT_SendMessage("Update nicht möglich, Werte aus selektiertem Basisblock nicht gültig", True)

@@ -214,6 +214,18 @@ Public Class MattenBaseBlockTests
     End Sub
 
     <Fact>
+    Public Sub UpdateSlaveBlocks_WhenThePathIsGone_KeepsTheSlaves()
+        Const Slave As String = " block=DIR pos={0},50,101 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:64|1071:0|1071:0|1040:0.5|1005:80|1070:0"
+        Dim out = TestHost.Open(Drawing("0", "INSERT handle=41" & String.Format(Slave, "11.5"), "INSERT handle=42" & String.Format(Slave, "13")), "40")
+        OpenPalette()
+        ISHCT_Matten2.UpdateSlaveBlocks()
+        Dim dwg = TestHost.Saved()
+        Assert.Empty(DrawingText.LinesOf(dwg, "ERASED"))
+        Assert.Equal({"41", "42"}, NewBaseBlocks(dwg).Select(Function(b) Field(b, "handle")).ToArray())
+        Assert.Contains("Pfadlinie kann nicht gefunden werden", out.ToString())
+    End Sub
+
+    <Fact>
     Public Sub CreateBaseBlockAsBreak_WithAnRlDefaultType_PlacesAGeBlockAndKeepsTheDefault()
         TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
                               "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",

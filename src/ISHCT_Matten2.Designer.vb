@@ -368,6 +368,8 @@ Partial Public Class ISHCT_Matten2
             Dim getCurve As Curve = findCurveAtPoint(AcadDoc, TrAct, "*", BaseItem.pPnt3D)
             If getCurve IsNot Nothing Then
                 IsOnCenterline = True
+                If Not getCurve.IsWriteEnabled Then getCurve.UpgradeOpen()
+                NewPolyline_Fwd = getCurve
             Else
                 ISHAT_AcadFunctions.ISHAT_SendMessage("Keine Polylinie unter Basisblock gefunden.", True)
             End If

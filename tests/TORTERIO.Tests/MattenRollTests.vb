@@ -165,4 +165,13 @@ Public Class MattenRollTests
                             Assert.Equal(100 - 0.1 * q.X - 0.05 * q.Y, q.Z, 3)
                         End Sub)
     End Sub
+
+    <Fact>
+    Public Sub CreatePolysByBlock_PlTakesThePolylineStartingAtTheBlockAsItsCentreline()
+        TestHost.Open(Drawing(BaseBlock("40", "10,25,0", "PL", "1", "1", "-1") & "LWPOLYLINE handle=41 pts=10,25;30,25" & vbLf), "40")
+        OpenPalette()
+        ISHCT_Matten2.createPolysByBlock(Nothing)
+        ' The user's polyline is the roll's centreline (on its layer, without XData); no new one is made.
+        Assert.Equal({"LWPOLYLINE handle=41 layer=" & P & "$CENTER2D$ pts=10,25;30,25"}, DrawingText.LinesOf(TestHost.Saved(), "LWPOLYLINE"))
+    End Sub
 End Class

@@ -316,7 +316,7 @@ Partial Public Class ISHCT_Matten2
         Dim NewPolyline_Fwd As Curve = Nothing
         Dim NewPolyline_Bwd As Curve = Nothing
 
-        If BaseItem.DirectionType.StartsWith("GE") OrElse String.IsNullOrEmpty(BaseItem.DirectionType) Then
+        If String.IsNullOrEmpty(BaseItem.DirectionType) OrElse BaseItem.DirectionType.StartsWith("GE") Then
             ' ## GERADE ##
             IsBackwards = False
             NewPolyline_Fwd = createCenterline2D_GE(TrAct, BaseItem, Surf, True)
@@ -392,6 +392,7 @@ Partial Public Class ISHCT_Matten2
             If TrimCurve_On Then trimCurve(NewPolyline_Bwd, CuttingEdges2DForRollEnd, BaseItem.MinLen2DBackwards, BaseItem.OffSetL, BaseItem.OffSetR, Layer)
             If ExtendOnEndByLayer Then extendCurveOnEndByLayer(NewPolyline_Bwd, Surf, Layer)
             trimCurve(NewPolyline_Bwd, BaseItem, CuttingPoints2DForRollEnd)
+            trimCurve(NewPolyline_Bwd, SurfBorder)
             If NewPolyline_Bwd IsNot Nothing Then
                 If NewPolyline_Bwd.GetDistanceAtParameter(NewPolyline_Bwd.EndParam) > 0 Then
                     NewPolyline_Fwd.JoinEntity(NewPolyline_Bwd)

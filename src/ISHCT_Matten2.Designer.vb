@@ -77,7 +77,10 @@ Partial Public Class ISHCT_Matten2
                     Catch exPath As Exception
                         PathCurve = Nothing
                     Finally
-                        If PathCurve Is Nothing Then ISHAT_AcadFunctions.ISHAT_SendMessage("Pfadlinie kann nicht gefunden werden", True)
+                        If PathCurve Is Nothing Then
+                            ISHAT_AcadFunctions.ISHAT_SendMessage("Pfadlinie kann nicht gefunden werden", True)
+                            IsOK = False
+                        End If
                     End Try
                 Else
                     ISHAT_AcadFunctions.ISHAT_SendMessage("Update nicht möglich, Werte aus selektiertem Basisblock nicht gültig", True)
@@ -313,7 +316,7 @@ Partial Public Class ISHCT_Matten2
         Dim NewPolyline_Fwd As Curve = Nothing
         Dim NewPolyline_Bwd As Curve = Nothing
 
-        If BaseItem.DirectionType.StartsWith("GE") OrElse String.IsNullOrEmpty(BaseItem.DirectionType) Then
+        If String.IsNullOrEmpty(BaseItem.DirectionType) OrElse BaseItem.DirectionType.StartsWith("GE") Then
             ' ## GERADE ##
             IsBackwards = False
             NewPolyline_Fwd = createCenterline2D_GE(TrAct, BaseItem, Surf, True)
@@ -365,6 +368,8 @@ Partial Public Class ISHCT_Matten2
             Dim getCurve As Curve = findCurveAtPoint(AcadDoc, TrAct, "*", BaseItem.pPnt3D)
             If getCurve IsNot Nothing Then
                 IsOnCenterline = True
+                If Not getCurve.IsWriteEnabled Then getCurve.UpgradeOpen()
+                NewPolyline_Fwd = getCurve
             Else
                 ISHAT_AcadFunctions.ISHAT_SendMessage("Keine Polylinie unter Basisblock gefunden.", True)
             End If
@@ -387,6 +392,7 @@ Partial Public Class ISHCT_Matten2
             If TrimCurve_On Then trimCurve(NewPolyline_Bwd, CuttingEdges2DForRollEnd, BaseItem.MinLen2DBackwards, BaseItem.OffSetL, BaseItem.OffSetR, Layer)
             If ExtendOnEndByLayer Then extendCurveOnEndByLayer(NewPolyline_Bwd, Surf, Layer)
             trimCurve(NewPolyline_Bwd, BaseItem, CuttingPoints2DForRollEnd)
+            trimCurve(NewPolyline_Bwd, SurfBorder)
             If NewPolyline_Bwd IsNot Nothing Then
                 If NewPolyline_Bwd.GetDistanceAtParameter(NewPolyline_Bwd.EndParam) > 0 Then
                     NewPolyline_Fwd.JoinEntity(NewPolyline_Bwd)

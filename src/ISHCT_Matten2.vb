@@ -227,6 +227,8 @@ Partial Public Class ISHCT_Matten2
 					ResultIds = getResultItemsByBaseBlocks(AcadDoc, TrAct, BaseItems)
 
 				Catch ex As Exception
+					MsgBox("Fehler bei Rollenknick (Rolle lesen)" & vbCrLf & ex.Message, MsgBoxStyle.Critical)
+					bOK = False
 				Finally
 					If TrAct IsNot Nothing Then
 						TrAct.Dispose()
@@ -238,8 +240,9 @@ Partial Public Class ISHCT_Matten2
 
 		If bOK Then
 			Dim BaseItem As myBaseBlockInfo = myBaseBlockInfo.getBaseItemWithDefaults()
-			' Any direction type other than GE… or KD… is replaced by "GE".
-			If Not BaseItem.DirectionType.StartsWith("GE") AndAlso Not BaseItem.DirectionType.StartsWith("KD") Then BaseItem.DirectionType = "GE"
+			' Any direction type other than GE… or KD… is replaced by "GE" for this block only; the
+			' field is set, so the stored default type stays.
+			If Not BaseItem.DirectionType.StartsWith("GE") AndAlso Not BaseItem.DirectionType.StartsWith("KD") Then BaseItem.pDirectionType = "GE"
 			InsertBaseBlockManually(BaseItem, PickPnt.ToArray())
 		End If
 
@@ -263,6 +266,8 @@ Partial Public Class ISHCT_Matten2
 				TrAct.Commit()
 
 			Catch ex As Exception
+				MsgBox("Fehler bei Rollenknick (alte Ergebnisse löschen)" & vbCrLf & ex.Message, MsgBoxStyle.Critical)
+				bOK = False
 			Finally
 				If TrAct IsNot Nothing Then
 					TrAct.Dispose()
@@ -275,8 +280,10 @@ Partial Public Class ISHCT_Matten2
 			End Try
 
 			' createPolysByBlock runs with the roll's base block as the pickfirst selection.
-			AcadDoc.Editor.SetImpliedSelection(New ObjectId() {RollItem.pBlRefID})
-			createPolysByBlock(Nothing)
+			If bOK Then
+				AcadDoc.Editor.SetImpliedSelection(New ObjectId() {RollItem.pBlRefID})
+				createPolysByBlock(Nothing)
+			End If
 		End If
 	End Sub
 
@@ -377,8 +384,12 @@ Partial Public Class ISHCT_Matten2
 								' Width is the 3D distance between the border start points, so a
 								' height difference widens it.
 								Dim RollWidth As Double = BorderFirst.StartPoint.DistanceTo(BorderSecond.StartPoint)
-								Dim DistFirst As Double = BorderFirst.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis).GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
-								Dim DistSecond As Double = BorderSecond.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis).GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
+								Dim ProjFirst As Curve = BorderFirst.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis)
+								Dim ProjSecond As Curve = BorderSecond.GetProjectedCurve(pPlaneXY, Vector3d.ZAxis)
+								Dim DistFirst As Double = ProjFirst.GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
+								Dim DistSecond As Double = ProjSecond.GetClosestPointTo(PntXY, False).DistanceTo(PntXY)
+								ProjFirst.Dispose()
+								ProjSecond.Dispose()
 
 								If DistFirst < RollWidth AndAlso DistSecond < RollWidth Then
 									RetColl.Add(RollBlRef.ObjectId)

@@ -191,4 +191,53 @@ Public Class MattenBaseBlockTests
         Assert.Equal("GE ... GERADE IN BLOCKRICHTUNG", Att(dwg, Field(blk, "handle"), "TYPE"))
         Assert.NotNull(DrawingText.LineOf(dwg, "40"))
     End Sub
+
+    <Fact>
+    Public Sub CreateBaseBlockAsBreak_OnARollWhoseBaseBlockIsErased_StopsWithAMessageAndChangesNothing()
+        Dim out = TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
+                              "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
+                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64"),
+                      "20,49", "20,40")
+        OpenPalette()
+        Dim db = HostSession.ActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            tr.GetObject(db.GetObjectId(False, New Handle(&H40), 0), OpenMode.ForWrite).Erase()
+            tr.Commit()
+        End Using
+        ISHCT_Matten2.createBaseBlockAsBreak()
+        Dim dwg = TestHost.Saved()
+        Assert.Empty(NewBaseBlocks(dwg))
+        Assert.NotNull(DrawingText.LineOf(dwg, "60"))
+        Assert.Contains("Fehler bei Rollenknick (Rolle lesen)", out.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub UpdateSlaveBlocks_WhenThePathIsGone_KeepsTheSlaves()
+        Const Slave As String = " block=DIR pos={0},50,101 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:64|1071:0|1071:0|1040:0.5|1005:80|1070:0"
+        Dim out = TestHost.Open(Drawing("0", "INSERT handle=41" & String.Format(Slave, "11.5"), "INSERT handle=42" & String.Format(Slave, "13")), "40")
+        OpenPalette()
+        ISHCT_Matten2.UpdateSlaveBlocks()
+        Dim dwg = TestHost.Saved()
+        Assert.Empty(DrawingText.LinesOf(dwg, "ERASED"))
+        Assert.Equal({"41", "42"}, NewBaseBlocks(dwg).Select(Function(b) Field(b, "handle")).ToArray())
+        Assert.Contains("Pfadlinie kann nicht gefunden werden", out.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub CreateBaseBlockAsBreak_WithAnRlDefaultType_PlacesAGeBlockAndKeepsTheDefault()
+        TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
+                              "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
+                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
+                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64"),
+                      "20,49", "20,40")
+        OpenPalette()
+        TORTERIO.My.MySettings.Default.Matten_BaseBlockDefaults_DirectionType = "RL ... entlang bestehender Rollenlinie"
+        ISHCT_Matten2.createBaseBlockAsBreak()
+        Dim dwg = TestHost.Saved()
+        Assert.Equal("GE", Att(dwg, Field(NewBaseBlocks(dwg).Single(), "handle"), "TYPE"))
+        Assert.Equal("RL ... entlang bestehender Rollenlinie", TORTERIO.My.MySettings.Default.Matten_BaseBlockDefaults_DirectionType)
+    End Sub
 End Class

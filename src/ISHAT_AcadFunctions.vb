@@ -732,7 +732,7 @@ Public Class ISHAT_AcadFunctions
             ' Setting them afterwards would leave the attributes unscaled and unrotated.
             BlRef.ScaleFactors = BlScale
             BlRef.Rotation = Rot
-            If BlDef.Annotative = AnnotativeStates.False Then
+            If BlDef.Annotative = AnnotativeStates.True Then
                 Try
                     Dim ocm As ObjectContextManager = Space.Database.ObjectContextManager
                     Dim occ As ObjectContextCollection = ocm.GetContextCollection("ACDB_ANNOTATIONSCALES")
@@ -1079,6 +1079,7 @@ Public Class ISHAT_AcadFunctions
                     Attrib.TransformBy(MoveMtx)
                 Next
             End If
+            ret = True
 
         End If
 
@@ -1375,14 +1376,16 @@ Public Class ISHAT_AcadFunctions
                     DistList.Sort()
                     Dim sortedDoubleColl As New DoubleCollection(DistList.ToArray)
 
-                    Dim AcadDocMSpace As BlockTableRecord = ISHAT_getModelSpace(AcadDoc.Database, TrAct, OpenMode.ForWrite)
+                    ' The pieces and the clone go into the space that owns the picked polyline (model
+                    ' space or a paper space layout), so the id swaps stay within one owner.
+                    Dim AcadDocMSpace As BlockTableRecord = TrAct.GetObject(Curve1.OwnerId, OpenMode.ForWrite)
 
                     Dim tmpClonedCurveObjectIDColl As New ObjectIdCollection(New ObjectId() {Curve1.ObjectId})
                     Dim tmpClonedCurveIDMapping As New IdMapping
                     ' The deep clone is made before any splitting, so both split calls start
                     ' from the full geometry. The original ends up with the first piece and
                     ' the clone with the last piece.
-                    AcadDoc.Database.DeepCloneObjects(tmpClonedCurveObjectIDColl, AcadDoc.Database.CurrentSpaceId, tmpClonedCurveIDMapping, False)
+                    AcadDoc.Database.DeepCloneObjects(tmpClonedCurveObjectIDColl, Curve1.OwnerId, tmpClonedCurveIDMapping, False)
                     Curve2 = TryCast(TrAct.GetObject(tmpClonedCurveIDMapping(Curve1.ObjectId).Value, OpenMode.ForWrite), Curve)
 
                     Dim curvesCurve1 As DBObjectCollection = Curve1.GetSplitCurves(sortedDoubleColl)
@@ -1392,6 +1395,10 @@ Public Class ISHAT_AcadFunctions
                     ' from the read-only object.
                     Curve1 = TryCast(TrAct.GetObject(Curve1.ObjectId, OpenMode.ForWrite), Curve)
                     Dim tmpCurve1 As Curve = curvesCurve1(0)
+                    ' The other pieces are not used and not in the database.
+                    For PieceIdx As Integer = 1 To curvesCurve1.Count - 1
+                        curvesCurve1(PieceIdx).Dispose()
+                    Next
                     AcadDocMSpace.AppendEntity(tmpCurve1)
                     TrAct.AddNewlyCreatedDBObject(tmpCurve1, True)
                     ' SwapIdWith hands the original ObjectId, handle, xdata and extension
@@ -1405,6 +1412,9 @@ Public Class ISHAT_AcadFunctions
 
                     Curve2 = TryCast(TrAct.GetObject(Curve2.ObjectId, OpenMode.ForWrite), Curve)
                     Dim tmpCurve2 As Curve = curvesCurve2(curvesCurve2.Count - 1)
+                    For PieceIdx As Integer = 0 To curvesCurve2.Count - 2
+                        curvesCurve2(PieceIdx).Dispose()
+                    Next
                     AcadDocMSpace.AppendEntity(tmpCurve2)
                     TrAct.AddNewlyCreatedDBObject(tmpCurve2, True)
                     ' The same swap for the clone: its id and deep-cloned xdata move to the
@@ -1465,6 +1475,7 @@ Public Class ISHAT_AcadFunctions
                                                           New TypedValue(DxfCode.ExtendedDataAsciiString, UserName & "|" & Format(Now, "yyyyMMddHHmmss"))}
             ' Replaces any xdata this application already had on Ent.
             Ent.XData = New ResultBuffer(XData)
+            ret = True
         End If
 
         Return ret

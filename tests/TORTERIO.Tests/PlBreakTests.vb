@@ -21,6 +21,18 @@ Public Class PlBreakTests
     End Sub
 
     <Fact>
+    Public Sub PolylineInAPaperSpaceLayout_BothPartsStayInThatLayout()
+        TestHost.Open("BLOCK name=*Paper_Space base=0,0,0" & vbLf & "LWPOLYLINE handle=30 block=*Paper_Space pts=0,0;10,0", "30", "3,0", "6,0", "")
+        HostStandIn.Host.RunCommand("ISHCT_AcPlBreak")
+        Dim parts = DrawingText.LinesOf(TestHost.Saved(), "LWPOLYLINE")
+        Assert.Equal(2, parts.Length)
+        Assert.StartsWith("LWPOLYLINE handle=30 block=*Paper_Space ", parts(0))
+        Assert.EndsWith(" pts=0,0;3,0", parts(0))
+        Assert.Contains("block=*Paper_Space ", parts(1))
+        Assert.EndsWith(" pts=6,0;10,0", parts(1))
+    End Sub
+
+    <Fact>
     Public Sub PickAtAnEndIsIgnored_AndTheLoopGoesOnUntilEnter()
         TestHost.Open(Drawing, "30", "0,0", "10,5", "")
         HostStandIn.Host.RunCommand("ISHCT_AcPlBreak")

@@ -30,6 +30,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
+        Public ReadOnly Property OwnerId As ObjectId
+            Get
+                Return mOwner
+            End Get
+        End Property
+
         Public ReadOnly Property Handle As Handle
             Get
                 Return New Handle(mHandle)

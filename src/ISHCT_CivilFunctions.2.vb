@@ -18,8 +18,8 @@ Partial Public Class ISHCT_CivilFunctions
     ''' ISHCT_createQpLabel.
     ''' Polylines (LabelOnPolylineVertizes): one label at each vertex of each polyline of
     ''' PolylineIDs, at the vertex itself, with its distance from the polyline's start. These pass
-    ''' Point3d.Origin and the negative polyline number (-1 for the first), under which
-    ''' ISHCT_createQpLabel writes the point number of PointNoFormat.
+    ''' Point3d.Origin and the negative polyline number (-1 for the first), which ISHCT_createQpLabel
+    ''' writes in the point number of PointNoFormat as it writes a section's index there.
     ''' </summary>
     Friend Shared Function ISHCT_getQpLabels(ByVal AchsName As String, ByVal QPLinGroupName As String,
                                              ByVal DGMName As String, ByVal BlockName As String,

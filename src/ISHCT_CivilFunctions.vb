@@ -1047,7 +1047,11 @@ Partial Public Class ISHCT_CivilFunctions
                 ' Because this holds only without station equations, with any equation the
                 ' attribute is left unset and the result is False.
                 Dim QpIntPntStaObj As Point3d = AchsObj.GetClosestPointTo(QpIntPnt, False)
-                Dim QpIntPntStaDist As Double = CType(TrAct.GetObject(AchsObj.GetPolyline, OpenMode.ForRead), Curve).GetDistAtPoint(QpIntPntStaObj)
+                ' GetPolyline adds a new polyline to the drawing, so it is erased once the distance
+                ' is read.
+                Dim AchsPolyline As Curve = CType(TrAct.GetObject(AchsObj.GetPolyline, OpenMode.ForWrite), Curve)
+                Dim QpIntPntStaDist As Double = AchsPolyline.GetDistAtPoint(QpIntPntStaObj)
+                AchsPolyline.Erase()
                 If (AchsObj.StationEquations Is Nothing OrElse AchsObj.StationEquations.Count = 0) Then
                     Dim InsPntSta As Double = AchsObj.StartingStation + QpIntPntStaDist
 
@@ -1058,10 +1062,10 @@ Partial Public Class ISHCT_CivilFunctions
                 End If
             End If
 
-            ' The numbering attribute is written only when its name is not <...>, QpIntPnt lies
-            ' within 0.01 of the origin, and QpIndex is negative. In every other case this block
-            ' is skipped.
-            If ((AttName5.StartsWith("<") AndAlso AttName5.EndsWith(">")) OrElse QpIntPnt.DistanceTo(Point3d.Origin) > 0.01 OrElse Not (QpIndex < 0)) Then
+            ' The numbering attribute is written whenever its name is not <...>: QpIndex is the
+            ' section's index (from 0) for a section label and the negative polyline number for a
+            ' polyline label.
+            If (AttName5.StartsWith("<") AndAlso AttName5.EndsWith(">")) Then
             Else
                 Dim AttFormulaTXT As String = AttFormula5.Trim.ToUpper
 

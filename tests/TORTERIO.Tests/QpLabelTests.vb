@@ -97,6 +97,20 @@ Public Class QpLabelTests
     End Sub
 
     <Fact>
+    Public Sub QpLabelCreate_NumbersTheLabelsBySectionAndLeavesNoAlignmentPolylineBehind()
+        TestHost.Open(Drawing)
+        Run("ISHCT_AcQpLabelCreate",
+            Sub(dlg)
+                dlg.CHK_LabelOnInterval.Checked = True
+                dlg.TXT_DistOffset.Text = "10"
+            End Sub, "", "", "", "STA", "NR", "", "")
+        Dim dwg = TestHost.Saved()
+        Dim text = LabelsOf(dwg).Select(Function(l) l("STA") & " " & l("NR")).ToArray()
+        Assert.Equal({"1020,00 00-001", "1020,00 00-002", "1020,00 00-003", "1080,00 01-001", "1080,00 01-002", "1080,00 01-003"}, text)
+        Assert.Single(DrawingText.LinesOf(dwg, "LWPOLYLINE"))
+    End Sub
+
+    <Fact>
     Public Sub PlLabelCreate_LabelsEachVertexOfThePickedPolylines_WithNumberAndDistanceOnPolyline()
         Dim out = TestHost.Open(Drawing, "40 41")
         Run("ISHCT_AcPlLabelCreate", Sub(dlg) dlg.CMD_SelectPolylines.PerformClick(), "", "", "", "", "NR", "PDIST", "")

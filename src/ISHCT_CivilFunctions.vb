@@ -1519,8 +1519,8 @@ Partial Public Class ISHCT_CivilFunctions
     ''' For every closed lightweight polyline on PLineLayerName, computes cut, fill and net volume
     ''' of the named TIN volume surface inside that polyline alone. It then inserts BlockName at the
     ''' polyline's bounding-box centre showing the values. All existing boundaries of the surface
-    ''' are removed first. The result is always True; failures show only as messages and on
-    ''' MsgLabel.
+    ''' are removed first. The result is False when the run stopped early (no volume surface, no
+    ''' usable polyline, an error while reading the polylines); the cause is messaged.
     ''' </summary>
     Friend Shared Function ISHCT_getVolume(DgmName As String, PLineLayerName As String, MsgLabel As System.Windows.Forms.ToolStripStatusLabel, BlockName As String, AttName_Abtrag As String, AttName_Auftrag As String, AttName_Netto As String, DezimalPlaces As Integer) As Boolean
         Dim AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document = ISHAT_AcadFunctions.ISHAT_getActiveAcadDoc
@@ -1530,6 +1530,9 @@ Partial Public Class ISHCT_CivilFunctions
 
         'get the excavated surface
         Dim ExcaSurface As Autodesk.Civil.DatabaseServices.Surface = Nothing
+        ' The surface is read in DgmTrAct, which is disposed once its COM object has been taken
+        ' (before the boundary calls change the surface through COM), or when the run stops.
+        Dim DgmTrAct As Autodesk.AutoCAD.DatabaseServices.Transaction = AcadDoc.TransactionManager.StartTransaction()
         If (_retOK) Then
             If (MsgLabel IsNot Nothing) Then
                 MsgLabel.Text = "Abfrage DGM " & DgmName
@@ -1537,7 +1540,7 @@ Partial Public Class ISHCT_CivilFunctions
 
             ' True asks for a TIN volume surface. A surface of any other type comes back as
             ' Nothing.
-            ExcaSurface = ISHCT_getDgm(DgmName, True)
+            ExcaSurface = ISHCT_getDgm(DgmName, True, DgmTrAct)
 
             If (ExcaSurface IsNot Nothing) Then
                 If (ExcaSurface.IsVolumeSurface) Then
@@ -1589,6 +1592,8 @@ Partial Public Class ISHCT_CivilFunctions
                     Next
 
                 Catch ex As Exception
+                    TORTERIO.ISHAT_AcadFunctions.ISHAT_SendMessage("Fehler beim Lesen der Polylinien, Funktion 'TORTERIO_CivilTools_CivilFunctions.ISHCT_getVolume'" & vbCrLf & ex.Message, True)
+                    _retOK = False
                 Finally
                     If (TrAct IsNot Nothing) Then
                         TrAct.Dispose()
@@ -1600,9 +1605,9 @@ Partial Public Class ISHCT_CivilFunctions
                 _retOK = False
             End If
 
-            ' This overrides the earlier result: the run continues only when at least one usable
+            ' The run continues only when all polylines were read and at least one usable
             ' polyline was found.
-            _retOK = (MyBorderBlockRefColl.Count > 0)
+            _retOK = (_retOK AndAlso MyBorderBlockRefColl.Count > 0)
         End If
 
         'reset Boundaries on excavated surface
@@ -1613,6 +1618,7 @@ Partial Public Class ISHCT_CivilFunctions
             End If
 
             myTinVolSurf = CType(ExcaSurface.AcadObject, Autodesk.AECC.Interop.Land.AeccTinVolumeSurface)
+            DgmTrAct.Dispose()
             ' Removes boundaries at index 0 until none remain, so that each polyline is later
             ' measured on its own.
             While (myTinVolSurf.Boundaries.Count > 0)
@@ -1622,6 +1628,8 @@ Partial Public Class ISHCT_CivilFunctions
             myTinVolSurf.Update()
             ' DoEvents lets the status label repaint between the long surface updates.
             System.Windows.Forms.Application.DoEvents()
+        Else
+            DgmTrAct.Dispose()
         End If
 
         'add boundaries (and get volume values)
@@ -1688,7 +1696,7 @@ Partial Public Class ISHCT_CivilFunctions
         End If
 
 
-        Return True
+        Return _retOK
     End Function
 
     ''' <summary>

@@ -70,6 +70,7 @@ Public Class M3WithinPolyTests
         Run("Kreise")
         Dim dwg = TestHost.Saved()
         Assert.Contains("Objekt ist keine Polylinie (LW...) (Handle: &h34)", out.ToString())
+        Assert.Contains("Fehler bei der Auswertung der Flächen", out.ToString())
         Assert.Empty(DrawingText.LinesOf(dwg, "INSERT"))
         Assert.Contains("bname=Alt ", DrawingText.LineOf(dwg, "22"))
     End Sub

@@ -42,16 +42,15 @@ Public Class ISHCT_Math
             End If
             Dim Ang1 = getAngle2D(Pnt, P1)
             Dim Ang2 = getAngle2D(Pnt, P2)
-            Ang += (Ang2 - Ang1)
+            ' Each step is wrapped into (-π, π], the angle the edge subtends as seen from Pnt.
+            Dim AngStep As Double = Ang2 - Ang1
+            If AngStep > Math.PI Then AngStep -= 2 * Math.PI
+            If AngStep <= -Math.PI Then AngStep += 2 * Math.PI
+            Ang += AngStep
         Next
-        ' The total is reduced into [0, 2π] before it is compared with the tolerance.
-        While Ang > 2 * Math.PI
-            Ang -= 2 * Math.PI
-        End While
-        While Ang < 0
-            Ang += 2 * Math.PI
-        End While
-        If Math.Abs(Ang) < 0.00001 Then
+        ' The steps add up to ±2π for a point inside (the sign follows the polygon's direction)
+        ' and to 0 for a point outside.
+        If Math.Abs(Math.Abs(Ang) - 2 * Math.PI) < 0.00001 Then
             retVal = True
         End If
         Return retVal

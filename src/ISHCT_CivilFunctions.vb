@@ -1983,14 +1983,15 @@ Partial Public Class ISHCT_CivilFunctions
         Private Function isPointOnEdge2D(ByRef Pnt As Point3d) As Integer
             Dim _retEdge As Integer = 0 '0/1/2/3
 
-            ' Returns 1 for the line through corners 1-2, 2 for 2-3, 3 for 3-1, and 0 otherwise.
-            ' The test compares the ratios dX/dY exactly, with no tolerance. It checks the line
-            ' through the two corners, not the segment between them.
-            If ((Pnt.X - pPnt1.X) / (Pnt.Y - pPnt1.Y) = (pPnt2.X - pPnt1.X) / (pPnt2.Y - pPnt1.Y)) Then
+            ' Returns 1 for the edge between corners 1-2, 2 for 2-3, 3 for 3-1, and 0 otherwise.
+            ' The test compares the ratios dX/dY exactly, with no tolerance, for the line through
+            ' the two corners; the point must also lie between them (the plan vectors from it to
+            ' both corners point apart), so a point on the line's extension is not on the edge.
+            If ((Pnt.X - pPnt1.X) / (Pnt.Y - pPnt1.Y) = (pPnt2.X - pPnt1.X) / (pPnt2.Y - pPnt1.Y) AndAlso (Pnt.X - pPnt1.X) * (Pnt.X - pPnt2.X) + (Pnt.Y - pPnt1.Y) * (Pnt.Y - pPnt2.Y) <= 0) Then
                 _retEdge = 1
-            ElseIf ((Pnt.X - pPnt2.X) / (Pnt.Y - pPnt2.Y) = (pPnt3.X - pPnt2.X) / (pPnt3.Y - pPnt2.Y)) Then
+            ElseIf ((Pnt.X - pPnt2.X) / (Pnt.Y - pPnt2.Y) = (pPnt3.X - pPnt2.X) / (pPnt3.Y - pPnt2.Y) AndAlso (Pnt.X - pPnt2.X) * (Pnt.X - pPnt3.X) + (Pnt.Y - pPnt2.Y) * (Pnt.Y - pPnt3.Y) <= 0) Then
                 _retEdge = 2
-            ElseIf ((Pnt.X - pPnt3.X) / (Pnt.Y - pPnt3.Y) = (pPnt1.X - pPnt3.X) / (pPnt1.Y - pPnt3.Y)) Then
+            ElseIf ((Pnt.X - pPnt3.X) / (Pnt.Y - pPnt3.Y) = (pPnt1.X - pPnt3.X) / (pPnt1.Y - pPnt3.Y) AndAlso (Pnt.X - pPnt3.X) * (Pnt.X - pPnt1.X) + (Pnt.Y - pPnt3.Y) * (Pnt.Y - pPnt1.Y) <= 0) Then
                 _retEdge = 3
             End If
 
@@ -2056,7 +2057,9 @@ Partial Public Class ISHCT_CivilFunctions
                 Dim phi As Double = 0
 
                 If (d_x = 0) Then
-                    phi = Math.PI / 2
+                    ' Straight up gives π/2, straight down -π/2 (3π/2 below), as d_y < 0 does
+                    ' for the other directions.
+                    phi = Math.Sign(d_y) * Math.PI / 2
                 Else
                     phi = Math.Atan(Math.Abs(d_y / d_x))
                     If (d_x < 0) Then
@@ -2227,8 +2230,8 @@ Partial Public Class ISHCT_CivilFunctions
         End Function
 
         ''' <summary>
-        ''' Returns the first triangle other than NotThisTriangle that has Pnt on one of its edge
-        ''' lines or inside it, or Nothing. Triangles are told apart only by pID. The edge test runs
+        ''' Returns the first triangle other than NotThisTriangle that has Pnt on one of its edges
+        ''' or inside it, or Nothing. Triangles are told apart only by pID. The edge test runs
         ''' first, so a point on a shared edge goes to whichever triangle comes first in the list.
         ''' </summary>
         Friend Shared Function findTriangle(ByRef Triangles As List(Of myTriang), ByRef NotThisTriangle As myTriang, ByRef Pnt As Point3d) As myTriang

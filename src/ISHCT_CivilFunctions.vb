@@ -1047,7 +1047,11 @@ Partial Public Class ISHCT_CivilFunctions
                 ' Because this holds only without station equations, with any equation the
                 ' attribute is left unset and the result is False.
                 Dim QpIntPntStaObj As Point3d = AchsObj.GetClosestPointTo(QpIntPnt, False)
-                Dim QpIntPntStaDist As Double = CType(TrAct.GetObject(AchsObj.GetPolyline, OpenMode.ForRead), Curve).GetDistAtPoint(QpIntPntStaObj)
+                ' GetPolyline adds a new polyline to the drawing, so it is erased once the distance
+                ' is read.
+                Dim AchsPolyline As Curve = CType(TrAct.GetObject(AchsObj.GetPolyline, OpenMode.ForWrite), Curve)
+                Dim QpIntPntStaDist As Double = AchsPolyline.GetDistAtPoint(QpIntPntStaObj)
+                AchsPolyline.Erase()
                 If (AchsObj.StationEquations Is Nothing OrElse AchsObj.StationEquations.Count = 0) Then
                     Dim InsPntSta As Double = AchsObj.StartingStation + QpIntPntStaDist
 
@@ -1058,10 +1062,10 @@ Partial Public Class ISHCT_CivilFunctions
                 End If
             End If
 
-            ' The numbering attribute is written only when its name is not <...>, QpIntPnt lies
-            ' within 0.01 of the origin, and QpIndex is negative. In every other case this block
-            ' is skipped.
-            If ((AttName5.StartsWith("<") AndAlso AttName5.EndsWith(">")) OrElse QpIntPnt.DistanceTo(Point3d.Origin) > 0.01 OrElse Not (QpIndex < 0)) Then
+            ' The numbering attribute is written whenever its name is not <...>: QpIndex is the
+            ' section's index (from 0) for a section label and the negative polyline number for a
+            ' polyline label.
+            If (AttName5.StartsWith("<") AndAlso AttName5.EndsWith(">")) Then
             Else
                 Dim AttFormulaTXT As String = AttFormula5.Trim.ToUpper
 
@@ -1515,8 +1519,8 @@ Partial Public Class ISHCT_CivilFunctions
     ''' For every closed lightweight polyline on PLineLayerName, computes cut, fill and net volume
     ''' of the named TIN volume surface inside that polyline alone. It then inserts BlockName at the
     ''' polyline's bounding-box centre showing the values. All existing boundaries of the surface
-    ''' are removed first. The result is always True; failures show only as messages and on
-    ''' MsgLabel.
+    ''' are removed first. The result is False when the run stopped early (no volume surface, no
+    ''' usable polyline, an error while reading the polylines); the cause is messaged.
     ''' </summary>
     Friend Shared Function ISHCT_getVolume(DgmName As String, PLineLayerName As String, MsgLabel As System.Windows.Forms.ToolStripStatusLabel, BlockName As String, AttName_Abtrag As String, AttName_Auftrag As String, AttName_Netto As String, DezimalPlaces As Integer) As Boolean
         Dim AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document = ISHAT_AcadFunctions.ISHAT_getActiveAcadDoc
@@ -1526,6 +1530,9 @@ Partial Public Class ISHCT_CivilFunctions
 
         'get the excavated surface
         Dim ExcaSurface As Autodesk.Civil.DatabaseServices.Surface = Nothing
+        ' The surface is read in DgmTrAct, which is disposed once its COM object has been taken
+        ' (before the boundary calls change the surface through COM), or when the run stops.
+        Dim DgmTrAct As Autodesk.AutoCAD.DatabaseServices.Transaction = AcadDoc.TransactionManager.StartTransaction()
         If (_retOK) Then
             If (MsgLabel IsNot Nothing) Then
                 MsgLabel.Text = "Abfrage DGM " & DgmName
@@ -1533,7 +1540,7 @@ Partial Public Class ISHCT_CivilFunctions
 
             ' True asks for a TIN volume surface. A surface of any other type comes back as
             ' Nothing.
-            ExcaSurface = ISHCT_getDgm(DgmName, True)
+            ExcaSurface = ISHCT_getDgm(DgmName, True, DgmTrAct)
 
             If (ExcaSurface IsNot Nothing) Then
                 If (ExcaSurface.IsVolumeSurface) Then
@@ -1585,6 +1592,8 @@ Partial Public Class ISHCT_CivilFunctions
                     Next
 
                 Catch ex As Exception
+                    TORTERIO.ISHAT_AcadFunctions.ISHAT_SendMessage("Fehler beim Lesen der Polylinien, Funktion 'TORTERIO_CivilTools_CivilFunctions.ISHCT_getVolume'" & vbCrLf & ex.Message, True)
+                    _retOK = False
                 Finally
                     If (TrAct IsNot Nothing) Then
                         TrAct.Dispose()
@@ -1596,9 +1605,9 @@ Partial Public Class ISHCT_CivilFunctions
                 _retOK = False
             End If
 
-            ' This overrides the earlier result: the run continues only when at least one usable
+            ' The run continues only when all polylines were read and at least one usable
             ' polyline was found.
-            _retOK = (MyBorderBlockRefColl.Count > 0)
+            _retOK = (_retOK AndAlso MyBorderBlockRefColl.Count > 0)
         End If
 
         'reset Boundaries on excavated surface
@@ -1609,6 +1618,7 @@ Partial Public Class ISHCT_CivilFunctions
             End If
 
             myTinVolSurf = CType(ExcaSurface.AcadObject, Autodesk.AECC.Interop.Land.AeccTinVolumeSurface)
+            DgmTrAct.Dispose()
             ' Removes boundaries at index 0 until none remain, so that each polyline is later
             ' measured on its own.
             While (myTinVolSurf.Boundaries.Count > 0)
@@ -1618,6 +1628,8 @@ Partial Public Class ISHCT_CivilFunctions
             myTinVolSurf.Update()
             ' DoEvents lets the status label repaint between the long surface updates.
             System.Windows.Forms.Application.DoEvents()
+        Else
+            DgmTrAct.Dispose()
         End If
 
         'add boundaries (and get volume values)
@@ -1684,7 +1696,7 @@ Partial Public Class ISHCT_CivilFunctions
         End If
 
 
-        Return True
+        Return _retOK
     End Function
 
     ''' <summary>
@@ -1971,14 +1983,15 @@ Partial Public Class ISHCT_CivilFunctions
         Private Function isPointOnEdge2D(ByRef Pnt As Point3d) As Integer
             Dim _retEdge As Integer = 0 '0/1/2/3
 
-            ' Returns 1 for the line through corners 1-2, 2 for 2-3, 3 for 3-1, and 0 otherwise.
-            ' The test compares the ratios dX/dY exactly, with no tolerance. It checks the line
-            ' through the two corners, not the segment between them.
-            If ((Pnt.X - pPnt1.X) / (Pnt.Y - pPnt1.Y) = (pPnt2.X - pPnt1.X) / (pPnt2.Y - pPnt1.Y)) Then
+            ' Returns 1 for the edge between corners 1-2, 2 for 2-3, 3 for 3-1, and 0 otherwise.
+            ' The test compares the ratios dX/dY exactly, with no tolerance, for the line through
+            ' the two corners; the point must also lie between them (the plan vectors from it to
+            ' both corners point apart), so a point on the line's extension is not on the edge.
+            If ((Pnt.X - pPnt1.X) / (Pnt.Y - pPnt1.Y) = (pPnt2.X - pPnt1.X) / (pPnt2.Y - pPnt1.Y) AndAlso (Pnt.X - pPnt1.X) * (Pnt.X - pPnt2.X) + (Pnt.Y - pPnt1.Y) * (Pnt.Y - pPnt2.Y) <= 0) Then
                 _retEdge = 1
-            ElseIf ((Pnt.X - pPnt2.X) / (Pnt.Y - pPnt2.Y) = (pPnt3.X - pPnt2.X) / (pPnt3.Y - pPnt2.Y)) Then
+            ElseIf ((Pnt.X - pPnt2.X) / (Pnt.Y - pPnt2.Y) = (pPnt3.X - pPnt2.X) / (pPnt3.Y - pPnt2.Y) AndAlso (Pnt.X - pPnt2.X) * (Pnt.X - pPnt3.X) + (Pnt.Y - pPnt2.Y) * (Pnt.Y - pPnt3.Y) <= 0) Then
                 _retEdge = 2
-            ElseIf ((Pnt.X - pPnt3.X) / (Pnt.Y - pPnt3.Y) = (pPnt1.X - pPnt3.X) / (pPnt1.Y - pPnt3.Y)) Then
+            ElseIf ((Pnt.X - pPnt3.X) / (Pnt.Y - pPnt3.Y) = (pPnt1.X - pPnt3.X) / (pPnt1.Y - pPnt3.Y) AndAlso (Pnt.X - pPnt3.X) * (Pnt.X - pPnt1.X) + (Pnt.Y - pPnt3.Y) * (Pnt.Y - pPnt1.Y) <= 0) Then
                 _retEdge = 3
             End If
 
@@ -2044,7 +2057,9 @@ Partial Public Class ISHCT_CivilFunctions
                 Dim phi As Double = 0
 
                 If (d_x = 0) Then
-                    phi = Math.PI / 2
+                    ' Straight up gives π/2, straight down -π/2 (3π/2 below), as d_y < 0 does
+                    ' for the other directions.
+                    phi = Math.Sign(d_y) * Math.PI / 2
                 Else
                     phi = Math.Atan(Math.Abs(d_y / d_x))
                     If (d_x < 0) Then
@@ -2215,8 +2230,8 @@ Partial Public Class ISHCT_CivilFunctions
         End Function
 
         ''' <summary>
-        ''' Returns the first triangle other than NotThisTriangle that has Pnt on one of its edge
-        ''' lines or inside it, or Nothing. Triangles are told apart only by pID. The edge test runs
+        ''' Returns the first triangle other than NotThisTriangle that has Pnt on one of its edges
+        ''' or inside it, or Nothing. Triangles are told apart only by pID. The edge test runs
         ''' first, so a point on a shared edge goes to whichever triangle comes first in the list.
         ''' </summary>
         Friend Shared Function findTriangle(ByRef Triangles As List(Of myTriang), ByRef NotThisTriangle As myTriang, ByRef Pnt As Point3d) As myTriang

@@ -1120,7 +1120,9 @@ Public Class ISHCT_Matten
                 If tmpInt.GetDistanceTo(Pnt2) > TolDist Then
 
                     'punkt mit richtung prüfen
-                    Dim tmpDirAngBetween As Double = Math.Abs(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection)
+                    ' The difference is taken within -π..π, so an exit at angle 0 matches a
+                    ' direction just under a full turn.
+                    Dim tmpDirAngBetween As Double = Math.Abs(Math.IEEERemainder(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection, 2 * Math.PI))
                     If Extend OrElse tmpDirAngBetween < TolAngle Then
                         resPnt = tmpInt
                     End If
@@ -1143,7 +1145,7 @@ Public Class ISHCT_Matten
                 If tmpInt.GetDistanceTo(Pnt2) > TolDist Then
 
                     'punkt mit richtung prüfen
-                    Dim tmpDirAngBetween As Double = Math.Abs(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection)
+                    Dim tmpDirAngBetween As Double = Math.Abs(Math.IEEERemainder(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection, 2 * Math.PI))
                     If Extend OrElse tmpDirAngBetween < TolAngle Then
                         resPnt = tmpInt
                     End If
@@ -1165,7 +1167,7 @@ Public Class ISHCT_Matten
                 If tmpInt.GetDistanceTo(Pnt2) > TolDist Then
 
                     'punkt mit richtung prüfen
-                    Dim tmpDirAngBetween As Double = Math.Abs(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection)
+                    Dim tmpDirAngBetween As Double = Math.Abs(Math.IEEERemainder(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection, 2 * Math.PI))
                     If Extend OrElse tmpDirAngBetween < TolAngle Then
                         resPnt = tmpInt
                     End If

@@ -142,6 +142,15 @@ Public Class MattenRollTests
     End Sub
 
     <Fact>
+    Public Sub CreatePolysByBlock_KdTurnedAHairUnderAFullTurn_RollsAlongX()
+        ' A rotation just under 2π points along +X, as the exits at angle 0 do.
+        TestHost.Open(Drawing(BaseBlock("50", "10,19.9,0", "KD", "1", "1", "-1", "6.283185307179585")), "50")
+        OpenPalette()
+        ISHCT_Matten2.createPolysByBlock(Nothing)
+        Assert.Contains(" pts=10,19.9;100,19.9 ", DrawingText.LinesOf(TestHost.Saved(), "LWPOLYLINE").Single())
+    End Sub
+
+    <Fact>
     Public Sub ProjectCurveToSurface_DrapesCurvesAndArcsOnTheirLayer_ReportsOneOffTheSurface()
         Dim out = TestHost.Open(Drawing("LAYER name=Weg color=3" & vbLf & "LWPOLYLINE handle=40 layer=Weg pts=10,10;50,10" & vbLf &
                                         "LINE handle=41 layer=Weg start=200,0,0 end=300,0,0" & vbLf &

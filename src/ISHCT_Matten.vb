@@ -396,7 +396,10 @@ Public Class ISHCT_Matten
                             ' The empty catch then skips the marker for this surface only.
                             Dim bPntExt As Double = Surface.FindElevationAtXY(tmpObj.Position.X, tmpObj.Position.Y)
 
-                            drawAlignment(TrAct, Surface, tmpObj, EndLayObjs)
+                            ' The marker's entities are kept only when drawAlignment succeeds.
+                            Using SubTr As Transaction = Doc.TransactionManager.StartTransaction()
+                                If drawAlignment(SubTr, Surface, tmpObj, EndLayObjs) Then SubTr.Commit()
+                            End Using
 
                         Catch ex As Exception
 
@@ -434,8 +437,8 @@ Public Class ISHCT_Matten
 
         Dim bSucces As Boolean = True
 
-        ' Any error is swallowed here. Entities created before it stay in the transaction and are
-        ' committed by the caller.
+        ' Any error is reported and returns False; the caller then drops the entities created
+        ' before it.
         Try
 
             'variablen definieren und mit standartwerten belegen
@@ -855,7 +858,8 @@ Public Class ISHCT_Matten
             End If
 
         Catch ex As Exception
-
+            bSucces = False
+            ISHAT_AcadFunctions.ISHAT_SendMessage("Mattenachse für Block '" & BlRef.Handle.ToString() & "' nicht erstellt: " & ex.Message, True)
         End Try
 
         Return bSucces

@@ -910,11 +910,12 @@ Public Class ISHCT_Matten
     Private Shared Function getProjectedPnts(ByRef TrAct As Transaction, ByRef Surface As Autodesk.Civil.DatabaseServices.TinSurface, ByRef Curve As Curve, ByRef ModSp As BlockTableRecord) As Geometry.Point3dCollection
 
         Dim projPntz As Geometry.Point3dCollection = Nothing
+        Dim tmpCrv As Curve = Nothing
 
         Try
 
             'tmp kopie von argumenkurve erstellen
-            Dim tmpCrv As Curve = CType(Curve.Clone, Curve)
+            tmpCrv = CType(Curve.Clone, Curve)
             ModSp.AppendEntity(tmpCrv)
             TrAct.AddNewlyCreatedDBObject(tmpCrv, True)
 
@@ -927,6 +928,8 @@ Public Class ISHCT_Matten
 
         Catch ex As Exception
             Debug.Print("Error projecting curve")
+            ' The clone is erased on failure too, so it does not stay in the model space.
+            If tmpCrv IsNot Nothing AndAlso Not tmpCrv.ObjectId.IsNull AndAlso Not tmpCrv.IsErased Then tmpCrv.Erase()
         End Try
 
         Return projPntz

@@ -125,6 +125,7 @@ Partial Public Class ISHCT_Matten2
                             ' No exit was found in the new triangle, so the trace ends with what
                             ' has been collected so far.
                             ISHAT_AcadFunctions.ISHAT_SendMessage("Fehler bei Triangulierungsauswertung", True)
+                            actLine.Dispose()
                             Exit While
                         End If
                         If Not actLine Is Nothing Then

@@ -286,7 +286,11 @@ Partial Public Class ISHCT_Matten2
                         ' offset. If the split returns nothing, the full projected section is
                         ' kept.
                         If Not (splitCurvesR.Count < 1) Then
+                            ' The projected section and the pieces past the border are not in the database;
+                            ' they are disposed here.
+                            pCrossSection3DR.Dispose()
                             pCrossSection3DR = splitCurvesR(0)
+                            For iR As Integer = 1 To splitCurvesR.Count - 1 : splitCurvesR(iR).Dispose() : Next
                         End If
                     Else
                         boVali = False
@@ -298,7 +302,9 @@ Partial Public Class ISHCT_Matten2
                         splitParamsL.Add(pCrossSection3DL.GetParameterAtPoint(pBorderPntL))
                         Dim splitCurvesL As DBObjectCollection = pCrossSection3DL.GetSplitCurves(splitParamsL)
                         If Not (splitCurvesL.Count < 1) Then
+                            pCrossSection3DL.Dispose()
                             pCrossSection3DL = splitCurvesL(0)
+                            For iL As Integer = 1 To splitCurvesL.Count - 1 : splitCurvesL(iL).Dispose() : Next
                         End If
                     Else
                         boVali = False

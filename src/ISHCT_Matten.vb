@@ -396,7 +396,10 @@ Public Class ISHCT_Matten
                             ' The empty catch then skips the marker for this surface only.
                             Dim bPntExt As Double = Surface.FindElevationAtXY(tmpObj.Position.X, tmpObj.Position.Y)
 
-                            drawAlignment(TrAct, Surface, tmpObj, EndLayObjs)
+                            ' The marker's entities are kept only when drawAlignment succeeds.
+                            Using SubTr As Transaction = Doc.TransactionManager.StartTransaction()
+                                If drawAlignment(SubTr, Surface, tmpObj, EndLayObjs) Then SubTr.Commit()
+                            End Using
 
                         Catch ex As Exception
 
@@ -434,8 +437,8 @@ Public Class ISHCT_Matten
 
         Dim bSucces As Boolean = True
 
-        ' Any error is swallowed here. Entities created before it stay in the transaction and are
-        ' committed by the caller.
+        ' Any error is reported and returns False; the caller then drops the entities created
+        ' before it.
         Try
 
             'variablen definieren und mit standartwerten belegen
@@ -855,7 +858,8 @@ Public Class ISHCT_Matten
             End If
 
         Catch ex As Exception
-
+            bSucces = False
+            ISHAT_AcadFunctions.ISHAT_SendMessage("Mattenachse für Block '" & BlRef.Handle.ToString() & "' nicht erstellt: " & ex.Message, True)
         End Try
 
         Return bSucces
@@ -906,11 +910,12 @@ Public Class ISHCT_Matten
     Private Shared Function getProjectedPnts(ByRef TrAct As Transaction, ByRef Surface As Autodesk.Civil.DatabaseServices.TinSurface, ByRef Curve As Curve, ByRef ModSp As BlockTableRecord) As Geometry.Point3dCollection
 
         Dim projPntz As Geometry.Point3dCollection = Nothing
+        Dim tmpCrv As Curve = Nothing
 
         Try
 
             'tmp kopie von argumenkurve erstellen
-            Dim tmpCrv As Curve = CType(Curve.Clone, Curve)
+            tmpCrv = CType(Curve.Clone, Curve)
             ModSp.AppendEntity(tmpCrv)
             TrAct.AddNewlyCreatedDBObject(tmpCrv, True)
 
@@ -923,6 +928,8 @@ Public Class ISHCT_Matten
 
         Catch ex As Exception
             Debug.Print("Error projecting curve")
+            ' The clone is erased on failure too, so it does not stay in the model space.
+            If tmpCrv IsNot Nothing AndAlso Not tmpCrv.ObjectId.IsNull AndAlso Not tmpCrv.IsErased Then tmpCrv.Erase()
         End Try
 
         Return projPntz
@@ -1120,7 +1127,9 @@ Public Class ISHCT_Matten
                 If tmpInt.GetDistanceTo(Pnt2) > TolDist Then
 
                     'punkt mit richtung prüfen
-                    Dim tmpDirAngBetween As Double = Math.Abs(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection)
+                    ' The difference is taken within -π..π, so an exit at angle 0 matches a
+                    ' direction just under a full turn.
+                    Dim tmpDirAngBetween As Double = Math.Abs(Math.IEEERemainder(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection, 2 * Math.PI))
                     If Extend OrElse tmpDirAngBetween < TolAngle Then
                         resPnt = tmpInt
                     End If
@@ -1143,7 +1152,7 @@ Public Class ISHCT_Matten
                 If tmpInt.GetDistanceTo(Pnt2) > TolDist Then
 
                     'punkt mit richtung prüfen
-                    Dim tmpDirAngBetween As Double = Math.Abs(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection)
+                    Dim tmpDirAngBetween As Double = Math.Abs(Math.IEEERemainder(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection, 2 * Math.PI))
                     If Extend OrElse tmpDirAngBetween < TolAngle Then
                         resPnt = tmpInt
                     End If
@@ -1165,7 +1174,7 @@ Public Class ISHCT_Matten
                 If tmpInt.GetDistanceTo(Pnt2) > TolDist Then
 
                     'punkt mit richtung prüfen
-                    Dim tmpDirAngBetween As Double = Math.Abs(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection)
+                    Dim tmpDirAngBetween As Double = Math.Abs(Math.IEEERemainder(Pnt2.GetVectorTo(tmpInt).Angle - RayDirection, 2 * Math.PI))
                     If Extend OrElse tmpDirAngBetween < TolAngle Then
                         resPnt = tmpInt
                     End If

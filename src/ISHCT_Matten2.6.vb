@@ -618,13 +618,13 @@ Partial Public Class ISHCT_Matten2
             ' flag. New values go at the end so that these positions stay the same.
             resBuffer = New ResultBuffer(
                 New TypedValue(1001, CivilMatten_EEDAppName_BaseBlock),         ' Appname
-                New TypedValue(1005, BaseBlockRef.Handle.Value),                ' Handle vom Basisblock sichern
+                New TypedValue(1005, BaseBlockRef.Handle.ToString()),           ' Handle vom Basisblock sichern
                 New TypedValue(1071, CountR),                                   ' anzahl Bahnen rechts als Integer
                 New TypedValue(1071, CountL),                                   ' anzahl Bahnen links als Integer
                 New TypedValue(1040, UeberlappungDist)                          ' Überlappungsdistanz als Double
                 )
             If Not BaseCurve Is Nothing Then
-                resBuffer.Add(New TypedValue(1005, BaseCurve.Handle.Value))
+                resBuffer.Add(New TypedValue(1005, BaseCurve.Handle.ToString()))
             Else
                 ' "0" marks a destination block that has no axis curve. Readers must treat it as
                 ' "no curve" and not look it up as a handle.
@@ -658,7 +658,7 @@ Partial Public Class ISHCT_Matten2
             Dim resBuffer As ResultBuffer
             resBuffer = New ResultBuffer(
                 New TypedValue(1001, CivilMatten_EEDAppName_ResPoly),              ' Appname
-                New TypedValue(1005, BaseBlockRefID.Handle.Value)             ' Handle vom Basisblock sichern
+                New TypedValue(1005, BaseBlockRefID.Handle.ToString())        ' Handle vom Basisblock sichern
                 )
 
             If Not ResultPoly.IsWriteEnabled Then

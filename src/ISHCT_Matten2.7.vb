@@ -277,7 +277,7 @@ Partial Public Class ISHCT_Matten2
             Dim resBuffer As ResultBuffer
             resBuffer = New ResultBuffer(
                 New TypedValue(1001, CivilMatten_EEDAppName_ResBlock),             ' Appname
-                New TypedValue(1005, BaseBlockRefID.Handle.Value)             ' Handle vom Basisblock sichern
+                New TypedValue(1005, BaseBlockRefID.Handle.ToString())        ' Handle vom Basisblock sichern
                 )
 
             If Not ResultBlock.IsWriteEnabled Then

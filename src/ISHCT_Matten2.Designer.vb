@@ -51,7 +51,7 @@ Partial Public Class ISHCT_Matten2
                             Dim SlaveBlRef As BlockReference = TryCast(TrAct.GetObject(SlaveId, OpenMode.ForRead), BlockReference)
                             If SlaveBlRef IsNot Nothing Then
                                 Dim XData As TypedValue() = SlaveBlRef.GetXDataForApplication("TORTERIO_C3DMATTEN_BASEBLOCK").AsArray()
-                                If CStr(XData(1).Value).ToString() = BaseHandle.Value.ToString() Then
+                                If CStr(XData(1).Value).ToString() = BaseHandle.ToString() Then
                                     If Not SettingsFound Then SettingsFound = myBaseBlockInfo.getEEDSettingsFromSlaveBlock(XData, ParallelCount1, ParallelCount2, PathHandle, PathOption)
                                     If Not SlaveBlRef.IsWriteEnabled Then SlaveBlRef.UpgradeOpen()
                                     SlaveBlRef.Erase()
@@ -68,7 +68,7 @@ Partial Public Class ISHCT_Matten2
                 ElseIf Not String.IsNullOrEmpty(PathHandle) Then
                     Dim PathCurve As Curve = Nothing
                     Try
-                        Dim PathHdl As New Handle(CLng(PathHandle))
+                        Dim PathHdl As New Handle(CLng("&h" & PathHandle))
                         Dim PathId As ObjectId = AcadDoc.Database.GetObjectId(False, PathHdl, 0)
                         If PathId.IsValid Then
                             PathCurve = TryCast(TrAct.GetObject(PathId, OpenMode.ForRead), Curve)

@@ -108,9 +108,9 @@ Partial Public Class ISHCT_Matten2
 						If XData Is Nothing Then XData = DbObj.GetXDataForApplication("TORTERIO_C3DMATTEN_RESULTBLOCK")
 
 						If XData IsNot Nothing Then
-							' The second XData item holds the base block handle as a decimal
-							' number: "4711" becomes 4711. Non-numeric text throws here.
-							BaseHandle = CLng(XData.AsArray()(1).Value.ToString())
+							' The second XData item holds the base block handle as a hex handle
+							' string: "1267" becomes 4711. Non-hex text throws here.
+							BaseHandle = CLng("&h" & XData.AsArray()(1).Value.ToString())
 
 							For Each BaseItem As myBaseBlockInfo In BaseItems
 								' The object's own handle must differ from the referenced one, so
@@ -152,7 +152,7 @@ Partial Public Class ISHCT_Matten2
 						Dim XData As ResultBuffer = DbObj.GetXDataForApplication("TORTERIO_C3DMATTEN_RESULTBLOCK")
 
 						If XData IsNot Nothing Then
-							Dim BaseHandle As Long = CLng(XData.AsArray()(1).Value.ToString())
+							Dim BaseHandle As Long = CLng("&h" & XData.AsArray()(1).Value.ToString())
 
 							If DbObj.Handle.Value <> BaseHandle AndAlso BaseItem.pBlRefID.Handle.Value = BaseHandle Then
 								If BaseItem.DirectionType <> "PL" OrElse Not DbObj.GetType().Equals(GetType(Polyline)) Then

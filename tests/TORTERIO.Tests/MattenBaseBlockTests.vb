@@ -8,7 +8,7 @@ Imports TORTERIO
 ''' <summary>
 ''' The Matten base-block jobs, started behind the licence check with the palette open, on a drawing
 ''' with a TIN surface (z = 100 + x / 10), the base block definition DIR and a master base block 40
-''' (decimal handle 64) at 10,50,101.
+''' at 10,50,101.
 ''' </summary>
 Public Class MattenBaseBlockTests
 
@@ -93,7 +93,7 @@ Public Class MattenBaseBlockTests
             Assert.Equal("0.25,0.25,0.25", Field(b, "scale"))
             Assert.Equal("Jute", Att(dwg, Field(b, "handle"), "MATERIAL"))
             Assert.Equal("KD ... KNICK AN DREIECKSKANTE", Att(dwg, Field(b, "handle"), "TYPE"))
-            Assert.Equal("TORTERIO_C3DMATTEN_BASEBLOCK|1005:64|1071:2|1071:1|1040:0.5|1005:0|1070:0", Field(b, "xdata"))
+            Assert.Equal("TORTERIO_C3DMATTEN_BASEBLOCK|1005:40|1071:2|1071:1|1040:0.5|1005:0|1070:0", Field(b, "xdata"))
         Next
     End Sub
 
@@ -111,12 +111,12 @@ Public Class MattenBaseBlockTests
         AssertPos(blks(5), 12, 54, 101.2)
         Assert.Equal(Math.PI / 2, Rot(blks(2)), 9)
         Assert.Equal(Math.PI, Rot(blks(4)), 9)
-        Assert.Equal("TORTERIO_C3DMATTEN_BASEBLOCK|1005:64|1071:0|1071:0|1040:0.5|1005:80|1070:1", Field(blks(4), "xdata"))
+        Assert.Equal("TORTERIO_C3DMATTEN_BASEBLOCK|1005:40|1071:0|1071:0|1040:0.5|1005:50|1070:1", Field(blks(4), "xdata"))
     End Sub
 
     <Fact>
     Public Sub UpdateSlaveBlocks_AfterThePathMoved_ReplacesTheSlavesAlongItTurnedLikeTheMaster()
-        Const Slave As String = " block=DIR pos={0},50,101 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:64|1071:0|1071:0|1040:0.5|1005:80|1070:0"
+        Const Slave As String = " block=DIR pos={0},50,101 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:40|1071:0|1071:0|1040:0.5|1005:50|1070:0"
         TestHost.Open(Drawing("0.5", "LWPOLYLINE handle=50 pts=20,50;23,50",
                               "INSERT handle=41" & String.Format(Slave, "11.5"), "INSERT handle=42" & String.Format(Slave, "13")), "40")
         OpenPalette()
@@ -128,12 +128,12 @@ Public Class MattenBaseBlockTests
         AssertPos(blks(0), 21.5, 50, 102.15)
         AssertPos(blks(1), 23, 50, 102.3)
         Assert.All(blks, Sub(b) Assert.Equal(0.5, Rot(b), 9))
-        Assert.All(blks, Sub(b) Assert.EndsWith("|1005:80|1070:0", Field(b, "xdata")))
+        Assert.All(blks, Sub(b) Assert.EndsWith("|1005:50|1070:0", Field(b, "xdata")))
     End Sub
 
     <Fact>
     Public Sub UpdateSlaveBlocks_OfParallelSlaves_DistributesThemAgainByTheRecordedCounts()
-        TestHost.Open(Drawing("0", "INSERT handle=41 block=DIR pos=30,30,103 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:64|1071:1|1071:0|1040:0.5|1005:0|1070:0"), "40")
+        TestHost.Open(Drawing("0", "INSERT handle=41 block=DIR pos=30,30,103 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:40|1071:1|1071:0|1040:0.5|1005:0|1070:0"), "40")
         OpenPalette()
         ISHCT_Matten2.UpdateSlaveBlocks()
         Dim dwg = TestHost.Saved()
@@ -144,8 +144,8 @@ Public Class MattenBaseBlockTests
     <Fact>
     Public Sub DeleteBaseBlockResults_ErasesTheCentrelineAndResultBlockOfTheChosenBaseBlockOnly()
         TestHost.Open(Drawing("0", "INSERT handle=41 block=DIR pos=10,60,101",
-                              "LWPOLYLINE handle=50 pts=10,50;30,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:64",
-                              "LWPOLYLINE handle=51 pts=10,60;30,60 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:65"), "40")
+                              "LWPOLYLINE handle=50 pts=10,50;30,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:40",
+                              "LWPOLYLINE handle=51 pts=10,60;30,60 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:41"), "40")
         Dim uc = OpenPalette()
         ' The result blocks as createBahn makes them.
         Dim db = HostSession.ActiveDocument.Database
@@ -173,17 +173,17 @@ Public Class MattenBaseBlockTests
     <Fact>
     Public Sub CreateBaseBlockAsBreak_PlacesANewBaseBlockAtThePointOnTheRollErasesTheOldResultsAndRerollsTheOldBlock()
         TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
-                              "LWPOLYLINE handle=50 pts=10,50;30,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:64",
+                              "LWPOLYLINE handle=50 pts=10,50;30,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:40",
                               "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
                               "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
                               "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
-                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64"),
+                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40"),
                       "20,49", "20,40")
         OpenPalette()
         ISHCT_Matten2.createBaseBlockAsBreak()
         Dim dwg = TestHost.Saved()
         ' The old base block is rolled out again, up to the new one.
-        Assert.Contains(DrawingText.LinesOf(dwg, "LWPOLYLINE"), Function(l) l.Contains(" pts=10,50;22,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:64"))
+        Assert.Contains(DrawingText.LinesOf(dwg, "LWPOLYLINE"), Function(l) l.Contains(" pts=10,50;22,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:40"))
         Assert.Equal({"50", "60"}, DrawingText.LinesOf(dwg, "ERASED").Select(Function(l) Field(l, "handle")).ToArray())
         Dim blk = NewBaseBlocks(dwg).Single()
         AssertPos(blk, 20, 49, 0)
@@ -198,7 +198,7 @@ Public Class MattenBaseBlockTests
                               "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
                               "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
                               "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
-                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64"),
+                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40"),
                       "20,49", "20,40")
         OpenPalette()
         Dim db = HostSession.ActiveDocument.Database
@@ -215,7 +215,7 @@ Public Class MattenBaseBlockTests
 
     <Fact>
     Public Sub UpdateSlaveBlocks_WhenThePathIsGone_KeepsTheSlaves()
-        Const Slave As String = " block=DIR pos={0},50,101 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:64|1071:0|1071:0|1040:0.5|1005:80|1070:0"
+        Const Slave As String = " block=DIR pos={0},50,101 xdata=TORTERIO_C3DMATTEN_BASEBLOCK|1005:40|1071:0|1071:0|1040:0.5|1005:50|1070:0"
         Dim out = TestHost.Open(Drawing("0", "INSERT handle=41" & String.Format(Slave, "11.5"), "INSERT handle=42" & String.Format(Slave, "13")), "40")
         OpenPalette()
         ISHCT_Matten2.UpdateSlaveBlocks()
@@ -231,7 +231,7 @@ Public Class MattenBaseBlockTests
                               "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
                               "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
                               "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
-                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64"),
+                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40"),
                       "20,49", "20,40")
         OpenPalette()
         TORTERIO.My.MySettings.Default.Matten_BaseBlockDefaults_DirectionType = "RL ... entlang bestehender Rollenlinie"

@@ -44,7 +44,7 @@ Public Class MattenRollTests
     End Function
 
     Private Const CentrelineOf30 As String = "REGAPP name=TORTERIO_C3DMATTEN_RESULTPOLY" & vbLf & "LAYER name=" & P & "$CENTER2D$" & vbLf &
-        "LWPOLYLINE handle=90 layer=" & P & "$CENTER2D$ pts=10,15;26,15;42,15 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:48" & vbLf
+        "LWPOLYLINE handle=90 layer=" & P & "$CENTER2D$ pts=10,15;26,15;42,15 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:30" & vbLf
 
     Private Shared Sub OpenPalette()
         Dim commands = GetType(TORTERIO_CivilTools_Load.CivilToolsCommands)
@@ -71,10 +71,10 @@ Public Class MattenRollTests
         Dim lines = DrawingText.LinesOf(TestHost.Saved(), "LWPOLYLINE")
         ' Base block 60 lies 2 to the right of roll 30, inside its 3 wide right part: the roll ends
         ' there plus EXTEND_ATBLOCK, before its 3D length of 40.
-        Assert.Contains(" layer=" & P & "$CENTER2D$ pts=10,15;42,15 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:48", lines(0))
-        Assert.Contains(" layer=" & P & "$CENTER2D$ pts=10,33;60,33 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:80", lines(1))
+        Assert.Contains(" layer=" & P & "$CENTER2D$ pts=10,15;42,15 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:30", lines(0))
+        Assert.Contains(" layer=" & P & "$CENTER2D$ pts=10,33;60,33 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:50", lines(1))
         ' Block 62 points south; rolled backwards too, its roll crosses the whole surface.
-        Assert.Contains(" layer=" & P & "$CENTER2D$ pts=73,40;73,26;73,0 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:98", lines(2))
+        Assert.Contains(" layer=" & P & "$CENTER2D$ pts=73,40;73,26;73,0 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:62", lines(2))
         Assert.Equal(3, lines.Length)
     End Sub
 
@@ -88,7 +88,7 @@ Public Class MattenRollTests
         ed.SetImpliedSelection({})
         ISHCT_Matten2.createPolysByBlock(Nothing)
         ' Block 70 stands on the right border of roll 30 (3 off its centreline across the 5 % slope).
-        Assert.Matches("layer=__AL_AL_STAR_D\$_____\$\$CENTER2D\$ pts=10,12\.003742\d*;20,12\.003742\d*;41\.99999\d*,12\.003742\d* xdata=TORTERIO_C3DMATTEN_RESULTPOLY\|1005:112$",
+        Assert.Matches("layer=__AL_AL_STAR_D\$_____\$\$CENTER2D\$ pts=10,12\.003742\d*;20,12\.003742\d*;41\.99999\d*,12\.003742\d* xdata=TORTERIO_C3DMATTEN_RESULTPOLY\|1005:70$",
                        DrawingText.LinesOf(TestHost.Saved(), "LWPOLYLINE").Last())
     End Sub
 
@@ -104,8 +104,8 @@ Public Class MattenRollTests
         Dim dwg = TestHost.Saved()
         Dim inserts = DrawingText.LinesOf(dwg, "INSERT").Where(Function(l) l.Contains("block=TORTERIO_MattenRes_")).ToArray()
         Assert.Equal(2, inserts.Length)
-        Assert.Contains("layer=" & P & "$ROLLRESULT$B_STANDARD block=TORTERIO_MattenRes_30___90 pos=10,15,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:48", inserts(0))
-        Assert.Contains("block=TORTERIO_MattenRes_40___41 pos=10,25,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:64", inserts(1))
+        Assert.Contains("layer=" & P & "$ROLLRESULT$B_STANDARD block=TORTERIO_MattenRes_30___90 pos=10,15,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:30", inserts(0))
+        Assert.Contains("block=TORTERIO_MattenRes_40___41 pos=10,25,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40", inserts(1))
         ' 32 along a 10 % slope; the borders 3 right and 1 left measured on the 5 % cross slope.
         Assert.Contains("text=32,16 ", AttOf(dwg, "30", "RESULT_LENC"))
         Assert.Contains("text=32,16 ", AttOf(dwg, "30", "RESULT_LENLR"))

@@ -16,6 +16,13 @@ Public Class MattenBaseBlockTests
         "EXTEND_ATBLOCK", "MATERIAL", "ROLL_ID", "ROLL_ID_GROUP", "RESULT_LENC", "RESULT_LENLL", "RESULT_LENLR", "RESULT_PNTSL", "RESULT_PNTSR", "RESULT_PNTEL", "RESULT_PNTER"}
     Private Const R As String = "__AL_AL_STAR_D$_____$$ROLLRESULT$"
 
+    ' The roll of base block 40 as createBahn leaves it: result block 60 with a right and a left border.
+    Private Shared ReadOnly RollOf40 As String() = {"LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
+        "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
+        "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
+        "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
+        "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40"}
+
     Private Shared Function Drawing(rot As String, ParamArray more As String()) As String
         Dim lines As New List(Of String) From {
             "TINSURFACE handle=20 name=Gelaende pts=0,0,100;100,0,110;100,100,110;0,100,100",
@@ -172,12 +179,7 @@ Public Class MattenBaseBlockTests
 
     <Fact>
     Public Sub CreateBaseBlockAsBreak_PlacesANewBaseBlockAtThePointOnTheRollErasesTheOldResultsAndRerollsTheOldBlock()
-        TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
-                              "LWPOLYLINE handle=50 pts=10,50;30,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:40",
-                              "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
-                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
-                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
-                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40"),
+        TestHost.Open(Drawing("0", RollOf40.Append("LWPOLYLINE handle=50 pts=10,50;30,50 xdata=TORTERIO_C3DMATTEN_RESULTPOLY|1005:40").ToArray()),
                       "20,49", "20,40")
         OpenPalette()
         ISHCT_Matten2.createBaseBlockAsBreak()
@@ -194,11 +196,7 @@ Public Class MattenBaseBlockTests
 
     <Fact>
     Public Sub CreateBaseBlockAsBreak_OnARollWhoseBaseBlockIsErased_StopsWithAMessageAndChangesNothing()
-        Dim out = TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
-                              "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
-                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
-                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
-                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40"),
+        Dim out = TestHost.Open(Drawing("0", RollOf40),
                       "20,49", "20,40")
         OpenPalette()
         Dim db = HostSession.ActiveDocument.Database
@@ -227,11 +225,7 @@ Public Class MattenBaseBlockTests
 
     <Fact>
     Public Sub CreateBaseBlockAsBreak_WithAnRlDefaultType_PlacesAGeBlockAndKeepsTheDefault()
-        TestHost.Open(Drawing("0", "LAYER name=" & R & "PR", "LAYER name=" & R & "PL",
-                              "BLOCK name=TORTERIO_MattenRes_40___50 base=0,0,0",
-                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PR pts=10,47;30,47",
-                              "LWPOLYLINE block=TORTERIO_MattenRes_40___50 layer=" & R & "PL pts=10,51;30,51",
-                              "INSERT handle=60 block=TORTERIO_MattenRes_40___50 pos=0,0,0 xdata=TORTERIO_C3DMATTEN_RESULTBLOCK|1005:40"),
+        TestHost.Open(Drawing("0", RollOf40),
                       "20,49", "20,40")
         OpenPalette()
         TORTERIO.My.MySettings.Default.Matten_BaseBlockDefaults_DirectionType = "RL ... entlang bestehender Rollenlinie"

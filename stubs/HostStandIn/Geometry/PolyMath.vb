@@ -7,10 +7,10 @@
 '
 ' OFFSET SIGN: a positive distance offsets to the RIGHT of the direction of travel (seen from
 ' above, i.e. looking down the Z axis), a negative distance to the LEFT. This follows the callers:
-' ISHCT_Matten2.2.vb:220 calls GetOffsetCurves(WidthR) "OffsetRight" and :238 GetOffsetCurves(-WidthL)
-' for the left side; ISHCT_Matten2.3.vb:603 shifts the centre by (OffSetR - OffSetL)/2 towards
-' rotation - 90 degrees (the right side); ISHCT_Matten.vb:761/768 builds side 1 with -Offset1 and
-' side 2 with +Offset2.
+' trimCurve (ISHCT_Matten2.Centerline3D.vb) calls GetOffsetCurves(WidthR) "OffsetRight" and
+' GetOffsetCurves(-WidthL) for the left side; createBahn (ISHCT_Matten2.Bahn.vb) shifts the centre by
+' (OffSetR - OffSetL)/2 towards rotation - 90 degrees (the right side); drawAlignment
+' (ISHCT_Matten.vb) builds side 1 with -Offset1 and side 2 with +Offset2.
 Imports Autodesk.AutoCAD.Geometry
 
 Namespace HostStandIn

@@ -236,14 +236,14 @@ Public Class F_Civil_AcLabelCreate
     ''' numbers.
     ''' </summary>
     Private Sub ReduceToInteger_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TXT_AttStationierungDecPlaces.KeyPress, TXT_AttHoehe1DecPlaces.KeyPress, TXT_AttHoehe2DecPlaces.KeyPress, TXT_AttHoeheDiffDecPlaces.KeyPress
-        If ("0123456789" & ChrW(8)).IndexOf(e.KeyChar) < 0 Then e.Handled = True
+        If ("0123456789" & ControlChars.Back).IndexOf(e.KeyChar) < 0 Then e.Handled = True
     End Sub
     ''' <summary>
     ''' Only digits, one comma as the decimal separator, and Backspace (ChrW(8)) get through. A
     ''' period is blocked.
     ''' </summary>
     Private Sub ReduceToDouble_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TXT_LabelIntervalDist.KeyPress, TXT_LabelIntervalStart.KeyPress
-        If ("0123456789," & ChrW(8)).IndexOf(e.KeyChar) < 0 Then
+        If ("0123456789," & ControlChars.Back).IndexOf(e.KeyChar) < 0 Then
             e.Handled = True
         ElseIf e.KeyChar = "," AndAlso DirectCast(sender, TextBox).Text.Contains(",") Then
             e.Handled = True
@@ -307,7 +307,7 @@ Public Class F_Civil_AcLabelCreate
             Dim AlignmentObj As Autodesk.Civil.DatabaseServices.Alignment = ISHCT_CivilFunctions.ISHCT_getAchse(CivilDocument, TrAct, COMB_CivilAchsen.Text)
 
             'Vorhandene Labels löschen ?
-            Dim EEDAppName As String = EEDAppName_AcLabelCreate & "_" & CType(AlignmentObj, Autodesk.Civil.DatabaseServices.Entity).Name
+            Dim EEDAppName As String = EEDAppName_AcLabelCreate & "_" & AlignmentObj.Name
             If CHK_DeletePreviousObjects.Checked Then
                 Dim edSel As Editor = docAct.Editor
                 Dim LabelObjectIds() As ObjectId = ISHAT_AcadFunctions.selectByEED(edSel, EEDAppName)
@@ -325,8 +325,8 @@ Public Class F_Civil_AcLabelCreate
 
             If CHK_LabelOnAlignmentPI.Checked Then
                 'Bei Achshauptpunkten beschriften
-                Dim StartParam As Double = CType(AlignmentObj, Autodesk.AutoCAD.DatabaseServices.Curve).StartParam
-                Dim EndParam As Double = CType(AlignmentObj, Autodesk.AutoCAD.DatabaseServices.Curve).EndParam
+                Dim StartParam As Double = AlignmentObj.StartParam
+                Dim EndParam As Double = AlignmentObj.EndParam
                 ' The loop steps by 1 from StartParam, so labels land on each whole parameter
                 ' value up to EndParam. For example, StartParam 0 and EndParam 3 give labels at 0,
                 ' 1, 2 and 3.
@@ -336,7 +336,7 @@ Public Class F_Civil_AcLabelCreate
                     Catch ex As Exception
                         ' A failing label is reported by its distance along the curve, and the
                         ' loop goes on with the next parameter.
-                        ISHAT_SendMessage("Error label @Param: " & CType(AlignmentObj, Autodesk.Aec.DatabaseServices.Entity).BaseCurve.GetDistanceAtParameter(Param).ToString, True)
+                        ISHAT_SendMessage("Error label @Param: " & AlignmentObj.BaseCurve.GetDistanceAtParameter(Param).ToString, True)
                         isValid = False
                     End Try
                 Next
@@ -352,7 +352,7 @@ Public Class F_Civil_AcLabelCreate
                     ' distance along the curve, because the loop below works in curve distance and
                     ' a station need not equal that distance.
                     AlignmentObj.PointLocation(StartDist, 0, PntX, PntY)
-                    Dist = CType(AlignmentObj, Autodesk.AutoCAD.DatabaseServices.Curve).GetDistAtPoint(CType(AlignmentObj, Autodesk.AutoCAD.DatabaseServices.Curve).GetClosestPointTo(New Point3d(PntX, PntY, 0), False))
+                    Dist = AlignmentObj.GetDistAtPoint(AlignmentObj.GetClosestPointTo(New Point3d(PntX, PntY, 0), False))
                 End If
 
                 Dim Intervalwidth As Double = Val(TXT_LabelIntervalDist.Text.Trim.Replace(",", "."))
@@ -362,9 +362,9 @@ Public Class F_Civil_AcLabelCreate
                     ' The loop runs in distance along the base curve, not in station. The end
                     ' value is read once. For example, with a length of 95 and a width of 20,
                     ' labels go at 0, 20, 40, 60 and 80.
-                    For LabelDist As Double = Dist To CType(AlignmentObj, Autodesk.Aec.DatabaseServices.Entity).BaseCurve.GetDistanceAtParameter(CType(AlignmentObj, Autodesk.Aec.DatabaseServices.Entity).BaseCurve.EndParam) Step Intervalwidth
+                    For LabelDist As Double = Dist To AlignmentObj.BaseCurve.GetDistanceAtParameter(AlignmentObj.BaseCurve.EndParam) Step Intervalwidth
                         Try
-                            Dim LabelParam As Double = CType(AlignmentObj, Autodesk.Aec.DatabaseServices.Entity).BaseCurve.GetParameterAtDistance(LabelDist)
+                            Dim LabelParam As Double = AlignmentObj.BaseCurve.GetParameterAtDistance(LabelDist)
                             createLabel(TrAct, AlignmentObj, LabelParam, EEDAppName)
                         Catch ex As Exception
                             ' A failing label is reported and skipped, and the remaining interval
@@ -412,11 +412,11 @@ Public Class F_Civil_AcLabelCreate
         'Höhen auslesen und schreiben
         Dim OrtSpace As BlockTableRecord = ISHAT_getModelSpace(AlignmentObj.Database, TrAct, OpenMode.ForWrite)
         Dim BlockDefObj As BlockTableRecord = ISHAT_getBlockDef(TrAct, AlignmentObj.Database, COMB_BlockNames.Text)
-        Dim InsPnt As Point3d = CType(AlignmentObj, Autodesk.Aec.DatabaseServices.Entity).BaseCurve.GetPointAtParameter(Param)
+        Dim InsPnt As Point3d = AlignmentObj.BaseCurve.GetPointAtParameter(Param)
         Dim InsScale As Scale3d = New Scale3d(1, 1, 1)
         ' The rotation is the tangent angle minus 90 degrees, so the block's X axis stands across
         ' the alignment. A tangent pointing along +X gives a rotation of -π/2.
-        Dim ArcTan_def As Double = CType(AlignmentObj, Autodesk.AutoCAD.DatabaseServices.Curve).GetFirstDerivative(InsPnt).AngleOnPlane(New Autodesk.AutoCAD.Geometry.Plane) - (Math.PI / 2)
+        Dim ArcTan_def As Double = AlignmentObj.GetFirstDerivative(InsPnt).AngleOnPlane(New Autodesk.AutoCAD.Geometry.Plane) - (Math.PI / 2)
         Dim BlRef As BlockReference = ISHAT_insertBlockRef(TrAct, OrtSpace, BlockDefObj, InsPnt, InsScale, ArcTan_def)
 
         ' Each fill step reads its heights again on its own. The difference is therefore written

@@ -10,7 +10,7 @@ Public Class F_Civil_AcPkLabelCreate
     Private pLastAchsName As String = ""
     Private pLastQpLinienGruppeName As String = ""
 
-    Private Sub F_Civil_AcQpIntPnts_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub F_Civil_AcPkLabelCreate_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         fillStatBar()
         Dim ErrMsg As String = ""
         Dim Daten_OK As Boolean = True
@@ -40,7 +40,7 @@ Public Class F_Civil_AcPkLabelCreate
         End If
     End Sub
 
-    Private Sub F_Civil_AcQpIntPnts_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub F_Civil_AcPkLabelCreate_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         Try
             ' A failing save is ignored so that closing is never blocked.
             My.Settings.Save()
@@ -75,7 +75,7 @@ Public Class F_Civil_AcPkLabelCreate
                 ISHAT_SendMessage("keine Achsen in der aktuellen Zeichnung gefunden", True)
             End If
         Catch ex As Exception
-            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getAchsen'" & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & ex.Message, True)
+            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getAchsen'" & vbCrLf & ex.Message, True)
         End Try
     End Function
     Private Function getAchsQPLinGruppen(ByVal AchsName As String) As Boolean
@@ -100,7 +100,7 @@ Public Class F_Civil_AcPkLabelCreate
             End If
         Catch ex As Exception
             getAchsQPLinGruppen = False
-            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getAchsQPLinGruppen'" & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & ex.Message, True)
+            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getAchsQPLinGruppen'" & vbCrLf & ex.Message, True)
         End Try
         ' The combo is enabled only when real groups were found. A placeholder entry stays visible
         ' but cannot be changed.
@@ -114,9 +114,9 @@ Public Class F_Civil_AcPkLabelCreate
             ' selected before this is called.
             Dim Achse As String = COMB_CivilAchsen.Text.Trim()
 
-            Dim codesListe As List(Of String) = ISHCT_getCorridorNames(Achse)
-            If Not codesListe Is Nothing AndAlso codesListe.Count > 0 Then
-                COMB_CivilCorridors.Items.AddRange(codesListe.ToArray)
+            Dim corridorListe As List(Of String) = ISHCT_getCorridorNames(Achse)
+            If Not corridorListe Is Nothing AndAlso corridorListe.Count > 0 Then
+                COMB_CivilCorridors.Items.AddRange(corridorListe.ToArray)
                 getAchsCorridors = True
             Else
                 COMB_CivilCorridors.Items.Add("<keine Profilkörper an Achse>")
@@ -127,7 +127,7 @@ Public Class F_Civil_AcPkLabelCreate
             COMB_CivilCorridors.SelectedIndex = 0
         Catch ex As Exception
             getAchsCorridors = False
-            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getAchsCorridors'" & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & ex.Message, True)
+            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getAchsCorridors'" & vbCrLf & ex.Message, True)
         End Try
         COMB_CivilCorridors.Enabled = getAchsCorridors
     End Function
@@ -151,13 +151,13 @@ Public Class F_Civil_AcPkLabelCreate
                 ISHAT_SendMessage("kein Blöcke in der Zeichnung definiert", True)
             End If
         Catch ex As Exception
-            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getBlockNames'" & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & ex.Message, True)
+            ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcQpLabelCreate.getBlockNames'" & vbCrLf & ex.Message, True)
         End Try
     End Function
     Private Sub COMB_CivilAchsen_SelectedIndexChanged(sender As Object, e As EventArgs) Handles COMB_CivilAchsen.SelectedIndexChanged
-        Dim Achsest As String = COMB_CivilAchsen.Text
-        If Achsest.Trim.Length > 0 Then
-            getAchsQPLinGruppen(Achsest)
+        Dim AchsName As String = COMB_CivilAchsen.Text
+        If AchsName.Trim.Length > 0 Then
+            getAchsQPLinGruppen(AchsName)
             getAchsCorridors()
         End If
     End Sub
@@ -278,16 +278,14 @@ Public Class F_Civil_AcPkLabelCreate
             Try
                 ' The transaction only reads corridor codes. It is disposed in Finally without
                 ' Commit, so nothing is written to the drawing.
-                Dim acCurDb As Database = ISHAT_getActiveAcadDoc().Database
-                BlockTransaction = acCurDb.TransactionManager.StartTransaction()
+                BlockTransaction = ISHAT_getActiveAcadDoc().Database.TransactionManager.StartTransaction()
                 Dim _CorridorCodes As List(Of String) = ISHCT_getCorridorCodes(BlockTransaction, COMB_CivilCorridors.Text.Trim)
                 If Not _CorridorCodes Is Nothing Then
                     CHKLST_LabelCodes.Items.AddRange(_CorridorCodes.ToArray())
                     ' The saved list has the form ";A;B;". Split yields empty entries at both
                     ' ends; these are never list items, so they are skipped.
                     If Not My.Settings.LastSel_CorridorCodesToLabel.Replace(";", "").Trim().Length = 0 Then
-                        Dim strCodes As String = My.Settings.LastSel_CorridorCodesToLabel
-                        Dim _List As String() = strCodes.Split(";"c)
+                        Dim _List As String() = My.Settings.LastSel_CorridorCodesToLabel.Split(";"c)
                         For Each _item As String In _List
                             ' The list is Sorted, so a code's position must be looked up by value.
                             ' Matching is exact, so a code whose spelling changed is no longer
@@ -302,7 +300,7 @@ Public Class F_Civil_AcPkLabelCreate
                 ' The error is shown to the user. The code list keeps whatever was added before
                 ' the failure.
                 Debug.Print("Error selecting codes from corridor")
-                ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcPkLabelCreate.COMB_CivilCorridors_SelectedIndexChanged'" & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & ex.Message, True)
+                ISHAT_SendMessage("Unbekannter Fehler in Funktion 'F_Civil_AcPkLabelCreate.COMB_CivilCorridors_SelectedIndexChanged'" & vbCrLf & ex.Message, True)
             End Try
         Finally
             If BlockTransaction IsNot Nothing Then
@@ -345,7 +343,7 @@ Public Class F_Civil_AcPkLabelCreate
         Else
             ' The name depends on the alignment. For alignment "A1" it is
             ' "ISHCT_AcPkLabelCreate_A1".
-            Dim acDataObjName As String = "ISHCT_AcPkLabelCreate_" & COMB_CivilAchsen.Text
+            Dim acDataObjName As String = EEDAppName_AcPkLabelCreate & "_" & COMB_CivilAchsen.Text
             Dim Codes2Label As New List(Of String)
             ' No checked code gives an empty list, which is still passed on.
             For Each _item In CHKLST_LabelCodes.CheckedItems

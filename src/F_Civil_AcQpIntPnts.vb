@@ -247,7 +247,7 @@ Public Class F_Civil_AcQpIntPnts
     ''' </summary>
     Private Sub ReduceToInteger_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TXT_NumberOfDecimalplacesCoords.KeyPress, TXT_NumberOfDecimalplacesHeight.KeyPress
         '-----------------------------------------------------------------------------------------------------------
-        If ("0123456789" & Chr(8)).IndexOf(e.KeyChar) < 0 Then
+        If ("0123456789" & ControlChars.Back).IndexOf(e.KeyChar) < 0 Then
             e.Handled = True
         End If
     End Sub
@@ -332,7 +332,7 @@ Public Class F_Civil_AcQpIntPnts
                 End If
             Next
             Try
-                ' On .NET 8 Encoding.Default is UTF-8, not the Windows ANSI code page.
+                ' Encoding.Default is the system's ANSI code page on Windows (UTF-8 under Mono).
                 My.Computer.FileSystem.WriteAllText(sFile, sLine, False, System.Text.Encoding.Default)
                 ' Only kept after a successful write; it reaches disk when the settings are saved
                 ' on closing.

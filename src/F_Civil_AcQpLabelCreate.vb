@@ -19,7 +19,7 @@ Public Class F_Civil_AcQpLabelCreate
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub F_Civil_AcQpIntPnts_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub F_Civil_AcQpLabelCreate_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim DGMVorhanden As Boolean = False
 
         '--- Statusleiste füllen
@@ -64,7 +64,7 @@ Public Class F_Civil_AcQpLabelCreate
     ''' <summary>
     ''' Errors while saving are swallowed so that closing the form never fails on a settings write.
     ''' </summary>
-    Private Sub F_Civil_AcQpIntPnts_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub F_Civil_AcQpLabelCreate_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         '--- Formularinfos in die Settings schreiben
         Try
             My.MySettings.Default.Save()

@@ -10,7 +10,7 @@ Imports Autodesk.Aec.Land.DatabaseServices
 Public Class F_Civil_AcQplFlatten
 
     'UI Events-------------------------------------------
-    Private Sub F_Civil_AcQpIntPnts_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub F_Civil_AcQplFlatten_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Call fillStatBar()
 
         Dim loadingOK As Boolean = True

@@ -277,7 +277,7 @@ Public Class F_Civil_IntPntCreate
                     oTrans.Commit()
 
                 Catch ex As Exception
-                    ISHAT_AcadFunctions.ISHAT_SendMessage("Unbekannter Fehler aufgetreten:" & Chr(13) & Chr(10) & ex.Message, True)
+                    ISHAT_AcadFunctions.ISHAT_SendMessage("Unbekannter Fehler aufgetreten:" & vbCrLf & ex.Message, True)
                     bolContinue = False
 
                 Finally
@@ -300,7 +300,7 @@ Public Class F_Civil_IntPntCreate
             End If
 
         Catch ex As Exception
-            ISHAT_AcadFunctions.ISHAT_SendMessage("Unbekannter Fehler aufgetreten:" & Chr(13) & Chr(10) & ex.Message, True)
+            ISHAT_AcadFunctions.ISHAT_SendMessage("Unbekannter Fehler aufgetreten:" & vbCrLf & ex.Message, True)
         Finally
             ' The collection is released in every case, even when the run stopped early.
             If oIntPnts IsNot Nothing Then
@@ -331,22 +331,22 @@ Public Class F_Civil_IntPntCreate
 
         ' Dezimaltrennzeichen darf sich nicht wiederholen
         Dim tmpTextbox As TextBox = sender
-        Dim tmptmpText As String = tmpTextbox.Text
+        Dim tmpText As String = tmpTextbox.Text
 
         If e.KeyChar = _
             "." AndAlso _
-            tmptmpText.Contains(".") Then e.Handled = True
+            tmpText.Contains(".") Then e.Handled = True
 
         ' Minus-Zeichen kann nur am Beginn eingetragen werden
         If _
             e.KeyChar = "-" AndAlso _
-            (tmpTextbox.SelectionStart <> 0 OrElse tmptmpText.Contains("-")) Then e.Handled = True
+            (tmpTextbox.SelectionStart <> 0 OrElse tmpText.Contains("-")) Then e.Handled = True
 
 
     End Sub
 
 
-    Private Sub COMB_BlockNames_SelectedIndexChanged(sender As Object, e As EventArgs) Handles COMB_DestBlockNames.SelectedIndexChanged
+    Private Sub COMB_DestBlockNames_SelectedIndexChanged(sender As Object, e As EventArgs) Handles COMB_DestBlockNames.SelectedIndexChanged
         ' The attribute list is rebuilt for each chosen block, and the placeholder always goes
         ' first.
         Me.COMB_AttName_Hoehe.Items.Clear()
@@ -379,7 +379,7 @@ Public Class F_Civil_IntPntCreate
         pLastBlockAttName = Me.COMB_AttName_Hoehe.Text
     End Sub
 
-    Private Sub COMB_DestPointGroup_TextChanged(sender As Object, e As EventArgs) Handles TXT_CivilPointDescription.TextChanged
+    Private Sub TXT_CivilPointDescription_TextChanged(sender As Object, e As EventArgs) Handles TXT_CivilPointDescription.TextChanged
         pLastPointDescription = Me.TXT_CivilPointDescription.Text
     End Sub
 End Class

@@ -642,15 +642,13 @@ Public Class ISHAT_AcadFunctions
 
         Dim ret As Point3dCollection = Nothing
 
-        Dim CurveRead1 As Curve = Curve1
-        Dim CurveRead2 As Curve = Curve2
         Dim IntPntColl As New Point3dCollection
 
         Try
             ' OnBothOperands returns only points lying on both curves, without extending
             ' either one. The curves are projected onto the default Plane, the WCS XY plane,
             ' so curves at different elevations still meet where their plan views cross.
-            CurveRead1.IntersectWith(CurveRead2, Intersect.OnBothOperands, New Plane, IntPntColl, 0L, 0L)
+            Curve1.IntersectWith(Curve2, Intersect.OnBothOperands, New Plane, IntPntColl, 0L, 0L)
             If IntPntColl.Count > 0 Then
                 ret = IntPntColl
             Else
@@ -1105,7 +1103,7 @@ Public Class ISHAT_AcadFunctions
             Dim AllPnts() As PointOnCurve3d = Nothing
             Try
 
-                Dim isFirst As Boolean = False
+                Dim isSamplingValid As Boolean = False
                 ' The Ge curve's parameter range is not known to match either the distances or
                 ' the database parameters. The range is therefore first tried as distances,
                 ' then as parameters. Each try is accepted only when its first and last
@@ -1117,23 +1115,23 @@ Public Class ISHAT_AcadFunctions
                     If TmpPnt.DistanceTo(Curve.StartPoint) <= 0.0001 Then
                         TmpPnt = AllPnts(AllPnts.GetUpperBound(0)).GetPoint
                         If TmpPnt.DistanceTo(Curve.EndPoint) <= 0.0001 Then
-                            isFirst = True
+                            isSamplingValid = True
                         End If
                     End If
                 End If
-                If Not isFirst Then
+                If Not isSamplingValid Then
                     AllPnts = Curve.GetGeCurve.GetNewSamplePoints(Curve.StartParam, Curve.EndParam, ChordHeight)
                     TmpPnt = AllPnts(0).GetPoint
                     If TmpPnt.DistanceTo(Curve.StartPoint) <= 0.0001 Then
                         TmpPnt = AllPnts(AllPnts.GetUpperBound(0)).GetPoint
 
                         If TmpPnt.DistanceTo(Curve.EndPoint) <= 0.0001 Then
-                            isFirst = True
+                            isSamplingValid = True
                         End If
                     End If
                 End If
 
-                If isFirst Then
+                If isSamplingValid Then
                     Dim IdxPnt = 0
                     Dim IdxPntMax = AllPnts.GetUpperBound(0)
                     For Each Pnt As PointOnCurve3d In AllPnts
@@ -1255,13 +1253,11 @@ Public Class ISHAT_AcadFunctions
     ''' text gives 0. Str must not be Nothing.
     ''' </summary>
     Friend Shared Function toDouble(ByVal Str As String) As Double
-        Dim tmpStr As String = Str.Trim.Replace(",", ".")
-        Return Val(tmpStr)
+        Return Val(Str.Trim.Replace(",", "."))
     End Function
 
     Friend Shared Function toInt(ByVal Str As String) As Integer
-        Dim tmpStr As String = Str.Trim.Replace(",", ".")
-        Return CInt(Val(tmpStr))
+        Return CInt(Val(Str.Trim.Replace(",", ".")))
     End Function
 
 
@@ -1300,7 +1296,7 @@ Public Class ISHAT_AcadFunctions
 
             Dim Curve1 As Curve = Nothing
             Dim Curve2 As Curve = Nothing
-            Dim DistList As List(Of Double) = Nothing
+            Dim ParamList As List(Of Double) = Nothing
             While True
                 Dim loopAction As Boolean = True
                 ' Each pass has its own transaction, committed only after a complete split. A
@@ -1322,7 +1318,7 @@ Public Class ISHAT_AcadFunctions
                 End If
 
                 If loopAction Then
-                    DistList = New List(Of Double)
+                    ParamList = New List(Of Double)
                     For PntIdx As Integer = 0 To 1
                         Dim PromptPntRes As PromptPointResult = AcadDocED.GetPoint(PromptPntOpts)
 
@@ -1347,8 +1343,8 @@ Public Class ISHAT_AcadFunctions
                                     ' This is an exact double comparison, so two picks of the
                                     ' same spot are stored once only when their parameters are
                                     ' identical.
-                                    If Not DistList.Contains(PickParam) Then
-                                        DistList.Add(PickParam)
+                                    If Not ParamList.Contains(PickParam) Then
+                                        ParamList.Add(PickParam)
                                     End If
                                 End If
 
@@ -1367,18 +1363,18 @@ Public Class ISHAT_AcadFunctions
                     Next
                     ' When both picks were at the ends, nothing is left to split and the loop
                     ' ends without a message.
-                    If loopAction Then loopAction = DistList.Count >= 1
+                    If loopAction Then loopAction = ParamList.Count >= 1
                 End If
 
                 If loopAction Then
                     ' The split takes parameters in ascending order, and the two picks can
-                    ' come in either order. DistList holds curve parameters, not distances.
-                    DistList.Sort()
-                    Dim sortedDoubleColl As New DoubleCollection(DistList.ToArray)
+                    ' come in either order.
+                    ParamList.Sort()
+                    Dim sortedDoubleColl As New DoubleCollection(ParamList.ToArray)
 
                     ' The pieces and the clone go into the space that owns the picked polyline (model
                     ' space or a paper space layout), so the id swaps stay within one owner.
-                    Dim AcadDocMSpace As BlockTableRecord = TrAct.GetObject(Curve1.OwnerId, OpenMode.ForWrite)
+                    Dim OwnerSpace As BlockTableRecord = TrAct.GetObject(Curve1.OwnerId, OpenMode.ForWrite)
 
                     Dim tmpClonedCurveObjectIDColl As New ObjectIdCollection(New ObjectId() {Curve1.ObjectId})
                     Dim tmpClonedCurveIDMapping As New IdMapping
@@ -1399,7 +1395,7 @@ Public Class ISHAT_AcadFunctions
                     For PieceIdx As Integer = 1 To curvesCurve1.Count - 1
                         curvesCurve1(PieceIdx).Dispose()
                     Next
-                    AcadDocMSpace.AppendEntity(tmpCurve1)
+                    OwnerSpace.AppendEntity(tmpCurve1)
                     TrAct.AddNewlyCreatedDBObject(tmpCurve1, True)
                     ' SwapIdWith hands the original ObjectId, handle, xdata and extension
                     ' dictionary to the first piece, so every reference to the picked polyline
@@ -1415,7 +1411,7 @@ Public Class ISHAT_AcadFunctions
                     For PieceIdx As Integer = 0 To curvesCurve2.Count - 2
                         curvesCurve2(PieceIdx).Dispose()
                     Next
-                    AcadDocMSpace.AppendEntity(tmpCurve2)
+                    OwnerSpace.AppendEntity(tmpCurve2)
                     TrAct.AddNewlyCreatedDBObject(tmpCurve2, True)
                     ' The same swap for the clone: its id and deep-cloned xdata move to the
                     ' last piece, and the full clone geometry is erased.

@@ -675,7 +675,7 @@ Partial Public Class ISHCT_CivilFunctions
                 PntStyleObj = TryCast(TrAct.GetObject(PntStyleObj.ObjectId, OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Styles.PointStyle)
             End If
 
-            Dim LayName As String = PntStyleObj.Name.ToUpper()
+            Dim PntStyleName As String = PntStyleObj.Name.ToUpper()
 
             PntStyleObj.MarkerSize = PntStyleObj.MarkerSize * ScaleFactor
         Next
@@ -711,10 +711,9 @@ Partial Public Class ISHCT_CivilFunctions
 
             'Lösche Texte
             If (eraseExistingObjects) Then
-                Dim AcadDocEd As Editor = AcadDoc.Editor
                 ' Every entity carrying EEDAppName data is erased, not only labels of this
                 ' corridor.
-                Dim posIDS() As ObjectId = TORTERIO.ISHAT_AcadFunctions.selectByEED(AcadDocEd, EEDAppName)
+                Dim posIDS() As ObjectId = TORTERIO.ISHAT_AcadFunctions.selectByEED(AcadDoc.Editor, EEDAppName)
 
                 If (posIDS IsNot Nothing AndAlso posIDS.GetLength(0) > 0) Then
                     For Each PID As ObjectId In posIDS
@@ -799,8 +798,7 @@ Partial Public Class ISHCT_CivilFunctions
                         Next
                     End If
 
-                    Dim AllCodes As String() = CorridorObj.FeatureLineCodeInfos.CodeNames()
-                    For Each CodeTxt As String In AllCodes
+                    For Each CodeTxt As String In CorridorObj.FeatureLineCodeInfos.CodeNames()
                         ' List.Contains is used, so code names are matched case-sensitively.
                         If (CodesToLabel.Contains(CodeTxt)) Then
                             For Each sta As Double In CorridorBaseline.SortedStations()
@@ -926,9 +924,8 @@ Partial Public Class ISHCT_CivilFunctions
         Try
             Dim AchsCurve As Curve = AchsObj.BaseCurve
             Dim pntOnCurve As Point3d = AchsCurve.GetClosestPointTo(Pnt, False)
-            Dim dirVec As Vector3d = AchsCurve.GetFirstDerivative(pntOnCurve)
 
-            _retVec = dirVec
+            _retVec = AchsCurve.GetFirstDerivative(pntOnCurve)
         Catch ex As Exception
 
         End Try
@@ -987,16 +984,16 @@ Partial Public Class ISHCT_CivilFunctions
 
         ' The rotation is the direction angle minus 90°, so an alignment heading east (0 rad)
         ' gives -π/2.
-        Dim myStetaInsertBlockref As Autodesk.AutoCAD.DatabaseServices.BlockReference = ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, ModSp, BlDef, _InsPnt, New Scale3d(1.0, 1.0, 1.0), AlDirAtPnt.Convert2d(New Plane).Angle - Math.PI / 2.0)
+        Dim myInsertBlockref As Autodesk.AutoCAD.DatabaseServices.BlockReference = ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, ModSp, BlDef, _InsPnt, New Scale3d(1.0, 1.0, 1.0), AlDirAtPnt.Convert2d(New Plane).Angle - Math.PI / 2.0)
 
         ' An attribute name of the form <...> switches that attribute off. Numeric values are
         ' passed on together with My.Settings.DecSeparator; text values pass False and an empty
         ' separator.
-        If (myStetaInsertBlockref IsNot Nothing) Then
+        If (myInsertBlockref IsNot Nothing) Then
             'Blockattribut: Höhe
             If (AttName.StartsWith("<") AndAlso AttName.EndsWith(">")) Then
             Else
-                _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myStetaInsertBlockref, AttName, Format(DGMZ, "0." & StrDup(DecPlaces, "0")), True, My.Settings.DecSeparator)
+                _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsertBlockref, AttName, Format(DGMZ, "0." & StrDup(DecPlaces, "0")), True, My.Settings.DecSeparator)
             End If
 
             'Blockattribut: DistToBaseline
@@ -1007,7 +1004,7 @@ Partial Public Class ISHCT_CivilFunctions
                 ' QpIntPnt is within 0.01 of the origin.
                 Dim qpDistToAchs As Double = New Point2d(QpIntPnt.X, QpIntPnt.Y).GetDistanceTo(New Point2d(InsPnt.X, InsPnt.Y))
 
-                _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myStetaInsertBlockref, AttName2, Format(qpDistToAchs, "0." & StrDup(AttDecPlaces2, "0")), True, My.Settings.DecSeparator)
+                _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsertBlockref, AttName2, Format(qpDistToAchs, "0." & StrDup(AttDecPlaces2, "0")), True, My.Settings.DecSeparator)
             End If
 
             'Blockattribut: DistToBaseline Seite
@@ -1016,25 +1013,24 @@ Partial Public Class ISHCT_CivilFunctions
 
                 Dim InsPnt2d As New Point2d(InsPnt.X, InsPnt.Y)
                 Dim QpIntPnt2d As New Point2d(QpIntPnt.X, QpIntPnt.Y)
-                Dim Dist_IsPnt_QpIntPnt As Double = QpIntPnt2d.GetDistanceTo(InsPnt2d)
 
                 ' No side is written when both points coincide in plan.
-                If (Dist_IsPnt_QpIntPnt > 0.00) Then
+                If (QpIntPnt2d.GetDistanceTo(InsPnt2d) > 0.00) Then
                     Dim v1 As Vector2d = AlDirAtPnt.Convert2d(New Plane)
                     ' Rotating the direction by -90° points to the right of travel: heading east
-                    ' (1,0) becomes (0,-1). The point named Links is therefore on the right, and
+                    ' (1,0) becomes (0,-1). The point Rechts is therefore on the right, and
                     ' being nearer to it means R.
-                    Dim Links As Point2d = QpIntPnt2d.Add(v1.RotateBy(-Math.PI / 2.0))
-                    Dim Rechts As Point2d = QpIntPnt2d.Add(v1.RotateBy(Math.PI / 2.0))
+                    Dim Rechts As Point2d = QpIntPnt2d.Add(v1.RotateBy(-Math.PI / 2.0))
+                    Dim Links As Point2d = QpIntPnt2d.Add(v1.RotateBy(Math.PI / 2.0))
                     Dim PosSeite As String = ""
 
-                    If (InsPnt2d.GetDistanceTo(Links) < InsPnt2d.GetDistanceTo(Rechts)) Then
+                    If (InsPnt2d.GetDistanceTo(Rechts) < InsPnt2d.GetDistanceTo(Links)) Then
                         PosSeite = "R"
                     Else
                         PosSeite = "L"
                     End If
 
-                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myStetaInsertBlockref, AttName3, PosSeite, False, "")
+                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsertBlockref, AttName3, PosSeite, False, "")
                 End If
             End If
 
@@ -1055,7 +1051,7 @@ Partial Public Class ISHCT_CivilFunctions
                 If (AchsObj.StationEquations Is Nothing OrElse AchsObj.StationEquations.Count = 0) Then
                     Dim InsPntSta As Double = AchsObj.StartingStation + QpIntPntStaDist
 
-                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myStetaInsertBlockref, AttName4, Format(InsPntSta, "0." & StrDup(AttDecPlaces4, "0")), True, My.Settings.DecSeparator)
+                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsertBlockref, AttName4, Format(InsPntSta, "0." & StrDup(AttDecPlaces4, "0")), True, My.Settings.DecSeparator)
                 Else
                     ISHAT_AcadFunctions.ISHAT_SendMessage("StationEquation not supported currently.", True)
                     _retOK = False
@@ -1118,7 +1114,7 @@ Partial Public Class ISHCT_CivilFunctions
 
                     ' The formula attribute is written only here, so a formula without an
                     ' upper-case N is never written.
-                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myStetaInsertBlockref, AttName5, AttFormulaTXT, False, "")
+                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsertBlockref, AttName5, AttFormulaTXT, False, "")
                 End If
             End If
 
@@ -1127,18 +1123,18 @@ Partial Public Class ISHCT_CivilFunctions
             If (AttName6.StartsWith("<") AndAlso AttName6.EndsWith(">")) Then
             Else
                 ' DistOnPolyline is written as given, negative values included.
-                _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myStetaInsertBlockref, AttName6, Format(DistOnPolyline, "0." & StrDup(AttDecPlaces6, "0")), True, My.Settings.DecSeparator)
+                _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsertBlockref, AttName6, Format(DistOnPolyline, "0." & StrDup(AttDecPlaces6, "0")), True, My.Settings.DecSeparator)
             End If
 
             If (AttName_BreaklineName.StartsWith("<") AndAlso AttName_BreaklineName.EndsWith(">")) Then
             Else
                 ' A blank breakline name leaves the attribute untouched.
                 If (BreaklineName.Trim.Length > 0) Then
-                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myStetaInsertBlockref, AttName_BreaklineName, BreaklineName.Trim, False, "")
+                    _retOK = ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsertBlockref, AttName_BreaklineName, BreaklineName.Trim, False, "")
                 End If
             End If
 
-            ISHAT_AcadFunctions.markObjWithEED(TrAct, myStetaInsertBlockref, EEDAppName)
+            ISHAT_AcadFunctions.markObjWithEED(TrAct, myInsertBlockref, EEDAppName)
         Else
             _retOK = False
         End If
@@ -1557,14 +1553,13 @@ Partial Public Class ISHCT_CivilFunctions
 
         'fill with objects on layer
         Dim MySelectionSet As Autodesk.AutoCAD.EditorInput.SelectionSet = Nothing
-        Dim MyBorderBlockRefColl As New Collection
+        Dim MyBorderPolylineColl As New Collection
         If (_retOK) Then
             If (MsgLabel IsNot Nothing) Then
                 MsgLabel.Text = "Abfrage Polylinien"
             End If
 
-            Dim AcadDocEd As Editor = AcadDoc.Editor
-            MySelectionSet = TORTERIO.ISHAT_AcadFunctions.ISHAT_getCurvesByLayer(AcadDocEd, PLineLayerName, True)
+            MySelectionSet = TORTERIO.ISHAT_AcadFunctions.ISHAT_getCurvesByLayer(AcadDoc.Editor, PLineLayerName, True)
 
             If (MySelectionSet IsNot Nothing) Then
                 'read all polylines
@@ -1582,7 +1577,7 @@ Partial Public Class ISHCT_CivilFunctions
                                 ' The COM object is stored because the boundary calls below go
                                 ' through COM, and the polylines are used after this transaction
                                 ' has been disposed.
-                                MyBorderBlockRefColl.Add(Item:=CType(myPL, Autodesk.AutoCAD.DatabaseServices.DBObject).AcadObject)
+                                MyBorderPolylineColl.Add(Item:=myPL.AcadObject)
                             Else
                                 TORTERIO.ISHAT_AcadFunctions.ISHAT_SendMessage("Objekt ist keine Polylinie (LW...) (Handle: &h" & Hex(myPL.Handle.Value) & ")", True)
                             End If
@@ -1607,7 +1602,7 @@ Partial Public Class ISHCT_CivilFunctions
 
             ' The run continues only when all polylines were read and at least one usable
             ' polyline was found.
-            _retOK = (_retOK AndAlso MyBorderBlockRefColl.Count > 0)
+            _retOK = (_retOK AndAlso MyBorderPolylineColl.Count > 0)
         End If
 
         'reset Boundaries on excavated surface
@@ -1635,12 +1630,12 @@ Partial Public Class ISHCT_CivilFunctions
         'add boundaries (and get volume values)
         If (_retOK) Then
             Dim i As Integer = 0
-            Dim acadApp As Autodesk.AutoCAD.Interop.AcadDocument = ISHAT_AcadFunctions.ISHAT_getAcadDocCOM(AcadDoc)
+            Dim acadDocCOM As Autodesk.AutoCAD.Interop.AcadDocument = ISHAT_AcadFunctions.ISHAT_getAcadDocCOM(AcadDoc)
 
-            For Each _myPL As Autodesk.AutoCAD.Interop.Common.AcadEntity In MyBorderBlockRefColl
+            For Each _myPL As Autodesk.AutoCAD.Interop.Common.AcadEntity In MyBorderPolylineColl
                 i += 1
                 If (MsgLabel IsNot Nothing) Then
-                    MsgLabel.Text = "Border " & i.ToString & " von " & MyBorderBlockRefColl.Count.ToString
+                    MsgLabel.Text = "Border " & i.ToString & " von " & MyBorderPolylineColl.Count.ToString
                 End If
 
                 'Add Border to surface
@@ -1664,9 +1659,9 @@ Partial Public Class ISHCT_CivilFunctions
                 ptIns(0) = (CType(minPt, Double())(0) + CType(maxPt, Double())(0)) / 2.0
                 ptIns(1) = (CType(minPt, Double())(1) + CType(maxPt, Double())(1)) / 2.0
 
-                Dim myStetaInsertBlockref As Autodesk.AutoCAD.Interop.Common.AcadBlockReference = acadApp.ModelSpace.InsertBlock(ptIns, BlockName, 1.0, 1.0, 1.0, 0.0, Reflection.Missing.Value)
+                Dim myInsertBlockref As Autodesk.AutoCAD.Interop.Common.AcadBlockReference = acadDocCOM.ModelSpace.InsertBlock(ptIns, BlockName, 1.0, 1.0, 1.0, 0.0, Reflection.Missing.Value)
 
-                For Each AttRef As Autodesk.AutoCAD.Interop.Common.AcadAttributeReference In CType(myStetaInsertBlockref.GetAttributes, System.Array)
+                For Each AttRef As Autodesk.AutoCAD.Interop.Common.AcadAttributeReference In CType(myInsertBlockref.GetAttributes, System.Array)
                     Dim AttTag As String = AttRef.TagString.ToUpper
                     ' Tags are upper-cased before the comparison but the given names are not.
                     ' AttName_Abtrag, AttName_Auftrag and AttName_Netto therefore match only when
@@ -1840,8 +1835,7 @@ Partial Public Class ISHCT_CivilFunctions
                                        AttName_Code As String, EEDAppName As String) As Boolean
             Dim _retOK As Boolean = False
 
-            Dim scn As New Autodesk.AutoCAD.Geometry.Scale3d(1, 1, 1)
-            Dim myInsert As Autodesk.AutoCAD.DatabaseServices.BlockReference = ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, Space, BlockDef, pPnt, scn, pPntRot)
+            Dim myInsert As Autodesk.AutoCAD.DatabaseServices.BlockReference = ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, Space, BlockDef, pPnt, New Autodesk.AutoCAD.Geometry.Scale3d(1, 1, 1), pPntRot)
 
             If (Not AttName_Code.StartsWith("<")) Then
                 ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, myInsert, AttName_Code, pCode, False, "")

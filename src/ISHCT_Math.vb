@@ -56,12 +56,10 @@ Public Class ISHCT_Math
         Return retVal
     End Function
     Public Shared Function getPolarPoint(ByRef Pnt As Point3d, ByVal Dist As Double, ByVal Angle As Double) As Point3d
-        Dim retVal As New Point3d(Pnt.X + Math.Cos(Angle) * Dist, Pnt.Y + Math.Sin(Angle) * Dist, Pnt.Z)
-        Return retVal
+        Return New Point3d(Pnt.X + Math.Cos(Angle) * Dist, Pnt.Y + Math.Sin(Angle) * Dist, Pnt.Z)
     End Function
     Public Shared Function getPolarPoint(ByRef Pnt As Point2d, ByVal Dist As Double, ByVal Angle As Double) As Point2d
-        Dim retVal As New Point2d(Pnt.X + Math.Cos(Angle) * Dist, Pnt.Y + Math.Sin(Angle) * Dist)
-        Return retVal
+        Return New Point2d(Pnt.X + Math.Cos(Angle) * Dist, Pnt.Y + Math.Sin(Angle) * Dist)
     End Function
     ''' <summary>
     ''' Always returns three values; Z is copied only when the input has at least three. Example:
@@ -108,7 +106,6 @@ Public Class ISHCT_Math
     Public Shared Function getZonCurve(ByVal Curve As Autodesk.AutoCAD.DatabaseServices.Curve, ByVal Pnt As Point3d) As Point3d
         ' The projection along Z gives the curve point nearest in plan view. With extend set to
         ' False, the result stays on the curve's own extent.
-        Dim retVal As Point3d = Curve.GetClosestPointTo(Pnt, Vector3d.ZAxis, False)
-        Return retVal
+        Return Curve.GetClosestPointTo(Pnt, Vector3d.ZAxis, False)
     End Function
 End Class

@@ -45,7 +45,7 @@ Public Class TORTERIO_CivilTools_CivilFunctionsInternal_DgmOffset
         ''' Distance to the closest registered point other than Pnt itself; anything within 0.000001
         ''' counts as the same point. Returns Double.MaxValue if there is no other point.
         ''' </summary>
-        Friend Shared Function getNearestPoint(ByRef Pnt As Point3d) As Double
+        Friend Shared Function getNearestPointDist(ByRef Pnt As Point3d) As Double
             Dim retVal As Double = Double.MaxValue
             For Each AP In AllPoints.Values
                 Dim Dist = AP.Pnt.DistanceTo(Pnt)
@@ -60,7 +60,7 @@ Public Class TORTERIO_CivilTools_CivilFunctionsInternal_DgmOffset
             pPnt = New Point3d(X, Y, Z)
             ' Coordinates are rounded to four decimals for the key, so 1.00004 and 1.0 both give
             ' "1.0000" and merge into one point.
-            pPntKey = CStr(Format(X, "0.0000")) & "|" & CStr(Format(Y, "0.0000")) & "|" & CStr(Format(Z, "0.0000"))
+            pPntKey = Format(X, "0.0000") & "|" & Format(Y, "0.0000") & "|" & Format(Z, "0.0000")
         End Sub
 
         Public Sub addDgmFace(ByRef Face As DgmFace)
@@ -102,27 +102,25 @@ Public Class TORTERIO_CivilTools_CivilFunctionsInternal_DgmOffset
             If pDgmFaces.Count >= 2 Then
                 Dim totAng2D As Double = 0
                 Dim totAng3D As Double = 0
-                Dim var As Vector3d
+                Dim sumNormal As Vector3d
                 Dim First As Boolean = True
                 For Each Face In pDgmFaces.Values
-                    Dim ang1 = Face.getAng2D(Me)
-                    Dim ang2 = Face.getAng3D(Me)
-                    totAng2D += ang1
-                    totAng3D += ang2
+                    totAng2D += Face.getAng2D(Me)
+                    totAng3D += Face.getAng3D(Me)
                 Next
                 For Each DgmFace In pDgmFaces.Values
                     Dim ang2D = DgmFace.getAng2D(Me)
                     Dim ang3D = DgmFace.getAng3D(Me)
                     If First = True Then
-                        var = DgmFace.Normal * (ang3D / totAng3D)
+                        sumNormal = DgmFace.Normal * (ang3D / totAng3D)
                         First = False
                     Else
-                        var = var.Add(DgmFace.Normal * (ang3D / totAng3D))
+                        sumNormal = sumNormal.Add(DgmFace.Normal * (ang3D / totAng3D))
                     End If
                 Next
                 ' Face normals never point downward, so the sum only has zero length when the
                 ' faces are vertical and their normals cancel.
-                pNormal = var.DivideBy(var.Length)
+                pNormal = sumNormal.DivideBy(sumNormal.Length)
             ElseIf pDgmFaces.Count = 1 Then
                 For Each Face In pDgmFaces.Values
                     pNormal = Face.Normal
@@ -282,7 +280,7 @@ Public Class TORTERIO_CivilTools_CivilFunctionsInternal_DgmOffset
                 Dim NewPnt As Point3d = Pnt.Pnt
                 Dim NewPntO As Point3d = Pnt.Pnt.Add(Pnt.Normal * OffsetDist)
                 ' Searches the shared registry of all points, not only the points passed in.
-                Dim NearestPnt As Double = DgmPnt.getNearestPoint(NewPntO)
+                Dim NearestDist As Double = DgmPnt.getNearestPointDist(NewPntO)
                 For Each Face In Pnt.Faces.Values
                     Dim N As New Line()
                     N.StartPoint = NewPnt
@@ -294,7 +292,7 @@ Public Class TORTERIO_CivilTools_CivilFunctionsInternal_DgmOffset
                 Dim L As New Line(NewPnt, NewPntO)
                 ' Red when another point is nearer than 99% of the offset. Example: OffsetDist 2
                 ' turns the line red below 1.98; otherwise it is blue.
-                If NearestPnt < OffsetDist * 0.99 Then
+                If NearestDist < OffsetDist * 0.99 Then
                     L.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 1)
                 Else
                     L.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 5)

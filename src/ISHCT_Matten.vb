@@ -78,9 +78,9 @@ Public Class ISHCT_Matten
             Dim ModSp As BlockTableRecord = ISHAT_AcadFunctions.ISHAT_getModelSpace(tmpDoc.Database, TrAct, OpenMode.ForWrite)
 
             Dim TargetLayer_VerlBl As LayerTableRecord = ISHAT_AcadFunctions.ISHAT_createLayer(TrAct, tmpDoc.Database, "_TORTERIO_01_VerlegeBlock", OpenMode.ForRead, 7, -1, 0, "", True, True, 0)
-            Dim TargetLayer_VerlBlId As ObjectId = CType(If(TargetLayer_VerlBl IsNot Nothing, TargetLayer_VerlBl.ObjectId, ObjectId.Null), ObjectId)
+            Dim TargetLayer_VerlBlId As ObjectId = If(TargetLayer_VerlBl IsNot Nothing, TargetLayer_VerlBl.ObjectId, ObjectId.Null)
             Dim TargetLayer_StopRol As LayerTableRecord = ISHAT_AcadFunctions.ISHAT_createLayer(TrAct, tmpDoc.Database, "_TORTERIO_02_StopRoll", OpenMode.ForRead, 7, -1, 0, "", True, True, 0)
-            Dim TargetLayer_StopRolId As ObjectId = CType(If(TargetLayer_StopRol IsNot Nothing, TargetLayer_StopRol.ObjectId, ObjectId.Null), ObjectId)
+            Dim TargetLayer_StopRolId As ObjectId = If(TargetLayer_StopRol IsNot Nothing, TargetLayer_StopRol.ObjectId, ObjectId.Null)
 
             Dim DirBlDef As BlockTableRecord = ISHAT_AcadFunctions.ISHAT_getBlockDef(TrAct, tmpDoc.Database, "DIR")
 
@@ -108,8 +108,8 @@ Public Class ISHCT_Matten
             End If
 
             ' The loop repeats until a pick is cancelled. All markers placed so far are committed
-            ' together at 187. An exception disposes the transaction uncommitted, so none are
-            ' kept.
+            ' together after the loop. An exception disposes the transaction uncommitted, so none
+            ' are kept.
             While bContinue
 
                 'abfragen zweier Kanten nacheinander
@@ -179,18 +179,18 @@ Public Class ISHCT_Matten
                     ' ends.
                     Dim BlAngl As Double = InsPnt.GetVectorTo(New Geometry.Point3d((RefLineObjOrth.EndPoint.X + RefLineObjDirOrth.EndPoint.X) / 2, (RefLineObjOrth.EndPoint.Y + RefLineObjDirOrth.EndPoint.Y) / 2, 0)).AngleOnPlane(New Geometry.Plane())
 
-                    Dim tmpObjId As Autodesk.AutoCAD.DatabaseServices.BlockReference = ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, ModSp, DirBlDef, InsPnt, BlScale, BlAngl)
+                    Dim tmpBlRef As Autodesk.AutoCAD.DatabaseServices.BlockReference = ISHAT_AcadFunctions.ISHAT_insertBlockRef(TrAct, ModSp, DirBlDef, InsPnt, BlScale, BlAngl)
 
-                    tmpObjId.LayerId = TargetLayer_VerlBlId
+                    tmpBlRef.LayerId = TargetLayer_VerlBlId
                     ' TYPE "GE" makes drawAlignment drape a straight plan line instead of walking
                     ' triangles.
-                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpObjId, "TYPE", "GE", False, "")
+                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpBlRef, "TYPE", "GE", False, "")
                     ' MAXENDLAYER names the layer of the stop line drawn below, so drawAlignment
                     ' trims at it.
-                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpObjId, "MAXENDLAYER", "_TORTERIO_02_StopRoll", False, "")
+                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpBlRef, "MAXENDLAYER", "_TORTERIO_02_StopRoll", False, "")
 
-                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpObjId, "OFFSET1", Format(BlDist, "0.00"), True, My.Settings.DecSeparator)
-                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpObjId, "OFFSET2", Format(BlDist, "0.00"), True, My.Settings.DecSeparator)
+                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpBlRef, "OFFSET1", Format(BlDist, "0.00"), True, My.Settings.DecSeparator)
+                    ISHAT_AcadFunctions.ISHAT_setBlockAttValue(TrAct, tmpBlRef, "OFFSET2", Format(BlDist, "0.00"), True, My.Settings.DecSeparator)
 
                     Dim tmpHxLine As Line = New Line(New Geometry.Point3d(RefLineObjOrth.EndPoint.X, RefLineObjOrth.EndPoint.Y, 0), New Geometry.Point3d(RefLineObjDirOrth.EndPoint.X, RefLineObjDirOrth.EndPoint.Y, 0))
                     tmpHxLine.LayerId = TargetLayer_StopRolId
@@ -292,7 +292,7 @@ Public Class ISHCT_Matten
 
                     Dim tmpBlRef As Autodesk.AutoCAD.DatabaseServices.BlockReference = TryCast(TrAct.GetObject(RefBlRefId, OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.BlockReference)
                     If tmpBlRef IsNot Nothing Then
-                        BlRefs.Add(TryCast(tmpBlRef, DBObject))
+                        BlRefs.Add(tmpBlRef)
                     End If
 
                 Else
@@ -306,7 +306,7 @@ Public Class ISHCT_Matten
 
                                 Dim tmpBlRef As Autodesk.AutoCAD.DatabaseServices.BlockReference = TryCast(TrAct.GetObject(tmpBlRefId, OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.BlockReference)
                                 If tmpBlRef IsNot Nothing Then
-                                    BlRefs.Add(TryCast(tmpBlRef, DBObject))
+                                    BlRefs.Add(tmpBlRef)
                                 End If
 
                             End If
@@ -357,10 +357,9 @@ Public Class ISHCT_Matten
                                 Dim tmpObj As Autodesk.AutoCAD.DatabaseServices.Curve = TryCast(TrAct.GetObject(tmpObjId, OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Curve)
                                 If tmpObj IsNot Nothing Then
                                     ' Civil objects and zero-length curves are excluded. The rest
-                                    ' are flattened to pPlane because the cut is found in plan at
-                                    ' 616.
+                                    ' are flattened to pPlane because the cut is found in plan.
                                     If Not tmpObj.GetType.FullName.ToUpper.Contains("CIVIL") AndAlso tmpObj.GetDistanceAtParameter(tmpObj.EndParam) > 0 Then
-                                        EndLayObjs.Add(TryCast(tmpObj.GetOrthoProjectedCurve(pPlane), DBObject))
+                                        EndLayObjs.Add(tmpObj.GetOrthoProjectedCurve(pPlane))
                                     End If
                                 End If
 
@@ -469,19 +468,17 @@ Public Class ISHCT_Matten
 
                         If tmpAtt.Tag.ToUpper = RollMaxLenAtt.ToUpper Then
 
-                            Dim tmpAttVal As String = tmpAtt.TextString
                             ' Val reads only "." as the decimal sign, so a comma is swapped first.
                             ' Text that is not numeric gives 0, and a value that is not positive
                             ' keeps the default maximum.
-                            Dim tmpVal As Double = Val(tmpAttVal.Replace(",", "."))
+                            Dim tmpVal As Double = Val(tmpAtt.TextString.Replace(",", "."))
                             If tmpVal > 0 Then
                                 tmpMaxLen = tmpVal
                             End If
 
                         ElseIf tmpAtt.Tag.ToUpper = RollMaxLayerAtt.ToUpper Then
 
-                            Dim tmpAttVal As String = tmpAtt.TextString
-                            tmpEndLay = tmpAttVal.Trim
+                            tmpEndLay = tmpAtt.TextString.Trim
 
                         ElseIf tmpAtt.Tag.ToUpper = RollTypeAtt.ToUpper Then
 
@@ -492,15 +489,13 @@ Public Class ISHCT_Matten
 
                         ElseIf tmpAtt.Tag.ToUpper = Offset1Att.ToUpper Then
 
-                            Dim tmpAttVal As String = tmpAtt.TextString
                             ' Here 0 is accepted, so an empty OFFSET1 makes that side run on the
                             ' centre line.
-                            tmpOff1 = Val(tmpAttVal.Replace(",", "."))
+                            tmpOff1 = Val(tmpAtt.TextString.Replace(",", "."))
 
                         ElseIf tmpAtt.Tag.ToUpper = Offset2Att.ToUpper Then
 
-                            Dim tmpAttVal As String = tmpAtt.TextString
-                            tmpOff2 = Val(tmpAttVal.Replace(",", "."))
+                            tmpOff2 = Val(tmpAtt.TextString.Replace(",", "."))
 
                         End If
 
@@ -527,7 +522,7 @@ Public Class ISHCT_Matten
             addVertex(TrAct, tmpCenterLine, StartPnt)
 
             ' Only "KD" and "GE" add vertices beyond the start point. Any other type leaves a
-            ' one-vertex line that the length check at 675 skips.
+            ' one-vertex line that the length check below skips.
             If tmpRollType = "KD" Then
 
                 Dim CurrTri As Autodesk.Civil.DatabaseServices.TinSurfaceTriangle = Surface.FindTriangleAtXY(StartPnt.X, StartPnt.Y)
@@ -648,10 +643,9 @@ Public Class ISHCT_Matten
 
                 Dim maxLenPnts As Geometry.Point3dCollection = getProjectedPnts(TrAct, Surface, tmpLine, ModSp)
                 If maxLenPnts IsNot Nothing Then
-                    ' Index 0 is skipped because the start vertex was already added at 489.
+                    ' Index 0 is skipped because the start vertex was already added above.
                     For i As Integer = 1 To maxLenPnts.Count - 1
-                        Dim tmpPnt As Geometry.Point3d = maxLenPnts(i)
-                        addVertex(TrAct, tmpCenterLine, tmpPnt)
+                        addVertex(TrAct, tmpCenterLine, maxLenPnts(i))
                     Next
                 End If
 
@@ -667,16 +661,15 @@ Public Class ISHCT_Matten
 
                     Dim tmpCenLine As Curve = tmpCenterLine.GetOrthoProjectedCurve(New Geometry.Plane)
 
-                    For Each tmpEndCrvs As Curve In EndLayObjs
+                    For Each tmpEndCrv As Curve In EndLayObjs
 
-                        Dim tmpLay As String = tmpEndCrvs.Layer
-                        If tmpLay.ToUpper = tmpEndLay.ToUpper Then
+                        If tmpEndCrv.Layer.ToUpper = tmpEndLay.ToUpper Then
 
                             Dim tmpIntPnts As New Geometry.Point3dCollection()
                             ' Only the first intersection with each stop curve is used. Across all
                             ' curves on the marker's end layer, the one nearest along the line
                             ' wins.
-                            tmpCenLine.IntersectWith(tmpEndCrvs, Intersect.OnBothOperands, tmpIntPnts, IntPtr.Zero, IntPtr.Zero)
+                            tmpCenLine.IntersectWith(tmpEndCrv, Intersect.OnBothOperands, tmpIntPnts, IntPtr.Zero, IntPtr.Zero)
                             If tmpIntPnts IsNot Nothing AndAlso tmpIntPnts.Count > 0 Then
 
                                 Dim tmpIntPnt As Geometry.Point3d = tmpIntPnts(0)
@@ -842,7 +835,7 @@ Public Class ISHCT_Matten
 
                     Dim tmpHatch As New Autodesk.AutoCAD.DatabaseServices.Hatch
                     ' The boundary is referenced by ObjectId, so the outline must already be in
-                    ' the model space (done at 731).
+                    ' the model space (done above).
                     tmpHatch.AppendLoop(HatchLoopTypes.External, New ObjectIdCollection(New ObjectId() {tmpPolygonPoly.ObjectId}))
                     tmpHatch.SetHatchPattern(HatchPatternType.PreDefined, "SOLID")
 
@@ -1028,16 +1021,16 @@ Public Class ISHCT_Matten
         Dim Pnt2_2d As New Geometry.Point2d(Pnt2.X, Pnt2.Y)
         Dim dblLen As Double = Pnt1_2d.GetDistanceTo(Pnt2_2d)
 
-        Dim dblHizo As Double = Pnt2.Z - Pnt1.Z
+        Dim dblDeltaZ As Double = Pnt2.Z - Pnt1.Z
 
-        If dblLen = 0 AndAlso dblHizo <> 0 Then
-            If dblHizo > 0 Then
+        If dblLen = 0 AndAlso dblDeltaZ <> 0 Then
+            If dblDeltaZ > 0 Then
                 dblSlope = Double.MaxValue
             Else
                 dblSlope = Double.MinValue
             End If
         Else
-            dblSlope = dblHizo / dblLen
+            dblSlope = dblDeltaZ / dblLen
         End If
 
         Return dblSlope
@@ -1058,8 +1051,6 @@ Public Class ISHCT_Matten
 
     Friend Shared Function getAngBetweenTriangles(ByRef Edge As Civil.DatabaseServices.TinSurfaceEdge, ByRef TriangBase As Civil.DatabaseServices.TinSurfaceTriangle) As Double
 
-        Dim dblVecZ As Double = 0
-
         Dim edgeMidpnt As New Geometry.Point3d((Edge.Vertex1.Location.X + Edge.Vertex2.Location.X) / 2, (Edge.Vertex1.Location.Y + Edge.Vertex2.Location.Y) / 2, (Edge.Vertex1.Location.Z + Edge.Vertex2.Location.Z) / 2)
         Dim edgeDir As Double = Edge.Vertex1.Location.GetVectorTo(Edge.Vertex2.Location).Convert2d(pPlane).Angle
         ' Extend is True because edgeDir + π/2 can exceed 2π. The perpendicular through the edge
@@ -1068,7 +1059,7 @@ Public Class ISHCT_Matten
         Dim triang1Int As Geometry.Point2d = getTriangleIntersectionPoint(TriangBase, edgeMidpnt, edgeDir + Math.PI / 2, True)  'beim erstversuch nur abgrenzungen berücksichtigen
 
         Dim triang2Int As New Geometry.Point2d()
-        If CType(Edge.Triangle1, Civil.DatabaseServices.TinSurfaceObject).Equals(TriangBase) Then
+        If Edge.Triangle1.Equals(TriangBase) Then
             triang2Int = getTriangleIntersectionPoint(Edge.Triangle2, edgeMidpnt, edgeDir + Math.PI / 2, True)
         Else
             triang2Int = getTriangleIntersectionPoint(Edge.Triangle1, edgeMidpnt, edgeDir + Math.PI / 2, True)
@@ -1076,8 +1067,8 @@ Public Class ISHCT_Matten
 
         ' Both elevations are read from the whole surface, so it does not matter which triangle
         ' supplies the Surface reference.
-        Dim triang1IntZ As Double = CType(Edge.Triangle1, Civil.DatabaseServices.TinSurfaceObject).Surface.FindElevationAtXY(triang1Int.X, triang1Int.Y)
-        Dim triang2IntZ As Double = CType(Edge.Triangle2, Civil.DatabaseServices.TinSurfaceObject).Surface.FindElevationAtXY(triang2Int.X, triang2Int.Y)
+        Dim triang1IntZ As Double = Edge.Triangle1.Surface.FindElevationAtXY(triang1Int.X, triang1Int.Y)
+        Dim triang2IntZ As Double = Edge.Triangle2.Surface.FindElevationAtXY(triang2Int.X, triang2Int.Y)
 
         Dim bVec1 As Geometry.Vector3d = edgeMidpnt.GetVectorTo(New Geometry.Point3d(triang1Int.X, triang1Int.Y, triang1IntZ))
         Dim bVec2 As Geometry.Vector3d = edgeMidpnt.GetVectorTo(New Geometry.Point3d(triang2Int.X, triang2Int.Y, triang2IntZ))
@@ -1086,11 +1077,8 @@ Public Class ISHCT_Matten
         ' Rounding keeps the cosine within [-1, 1], so Acos does not return NaN from
         ' floating-point noise.
         Dim rAng As Double = Math.Round(cosRatio, 8)
-        Dim dblAngBetween As Double = Math.Acos(rAng)
 
-        dblVecZ = dblAngBetween
-
-        Return dblVecZ
+        Return Math.Acos(rAng)
 
     End Function
 

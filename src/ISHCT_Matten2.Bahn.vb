@@ -257,38 +257,38 @@ Partial Public Class ISHCT_Matten2
 
                 'Jetzt werden innerlines und outerlines NEU aufgebaut
                 'Die enteilung muss sich aus den Liste ergeben:
-                For Each LolaRenntLenny As Point3dCollection In outerLinePoints
+                For Each LongSectPoints As Point3dCollection In outerLinePoints
                     ' Temporary polyline through one row of long-section points. Only its draped
                     ' copy stays, both in the block and in EvalLineCol1.
-                    Dim WalkupbrickyBrucky As Polyline3d = New Polyline3d(Poly3dType.SimplePoly, LolaRenntLenny, False)
-                    ModSp.AppendEntity(WalkupbrickyBrucky)
+                    Dim HelpLongSectPoly As Polyline3d = New Polyline3d(Poly3dType.SimplePoly, LongSectPoints, False)
+                    ModSp.AppendEntity(HelpLongSectPoly)
 
-                    Dim Eindhowen3D As Polyline3d = create3DPolyFromSurfaceAndCurve(Surf, CType(WalkupbrickyBrucky, Curve))
-                    WalkupbrickyBrucky.Erase()
-                    WalkupbrickyBrucky.Dispose()
-                    WalkupbrickyBrucky = Nothing
+                    Dim LongSectPoly3D As Polyline3d = create3DPolyFromSurfaceAndCurve(Surf, CType(HelpLongSectPoly, Curve))
+                    HelpLongSectPoly.Erase()
+                    HelpLongSectPoly.Dispose()
+                    HelpLongSectPoly = Nothing
 
 
-                    Eindhowen3D.LayerId = globalSettings.getLayerID_BorderPoly3DX(AcadDoc.Database, TrAct, BaseItem.Material)
-                    RetSpace.AppendEntity(Eindhowen3D)
-                    TrAct.AddNewlyCreatedDBObject(Eindhowen3D, True)
-                    EvalLineCol1.Add(Eindhowen3D)
+                    LongSectPoly3D.LayerId = globalSettings.getLayerID_BorderPoly3DX(AcadDoc.Database, TrAct, BaseItem.Material)
+                    RetSpace.AppendEntity(LongSectPoly3D)
+                    TrAct.AddNewlyCreatedDBObject(LongSectPoly3D, True)
+                    EvalLineCol1.Add(LongSectPoly3D)
 
                 Next
-                For Each LolaRenntLenny As Point3dCollection In innerLinePoints
-                    Dim WalkupbrickyBrucky As Polyline3d = New Polyline3d(Poly3dType.SimplePoly, LolaRenntLenny, False)
-                    ModSp.AppendEntity(WalkupbrickyBrucky)
+                For Each LongSectPoints As Point3dCollection In innerLinePoints
+                    Dim HelpLongSectPoly As Polyline3d = New Polyline3d(Poly3dType.SimplePoly, LongSectPoints, False)
+                    ModSp.AppendEntity(HelpLongSectPoly)
 
-                    Dim Eindhowen3D As Polyline3d = create3DPolyFromSurfaceAndCurve(Surf, CType(WalkupbrickyBrucky, Curve))
-                    WalkupbrickyBrucky.Erase()
-                    WalkupbrickyBrucky.Dispose()
-                    WalkupbrickyBrucky = Nothing
+                    Dim LongSectPoly3D As Polyline3d = create3DPolyFromSurfaceAndCurve(Surf, CType(HelpLongSectPoly, Curve))
+                    HelpLongSectPoly.Erase()
+                    HelpLongSectPoly.Dispose()
+                    HelpLongSectPoly = Nothing
 
 
-                    Eindhowen3D.LayerId = globalSettings.getLayerID_BorderPoly3DX(AcadDoc.Database, TrAct, BaseItem.Material)
-                    RetSpace.AppendEntity(Eindhowen3D)
-                    TrAct.AddNewlyCreatedDBObject(Eindhowen3D, True)
-                    EvalLineCol2.Add(Eindhowen3D)
+                    LongSectPoly3D.LayerId = globalSettings.getLayerID_BorderPoly3DX(AcadDoc.Database, TrAct, BaseItem.Material)
+                    RetSpace.AppendEntity(LongSectPoly3D)
+                    TrAct.AddNewlyCreatedDBObject(LongSectPoly3D, True)
+                    EvalLineCol2.Add(LongSectPoly3D)
                 Next
 
 
@@ -606,8 +606,8 @@ Partial Public Class ISHCT_Matten2
 				Dim AddPointForAttPosLine = ISHCT_Math.getPolarPoint(BaseItem.Pnt3D, OffsetCenter / 2, BaseItem.pRotation - (Math.PI / 2))
 				Dim PointForAttPosLineVec = BaseItem.Pnt3D.GetVectorTo(AddPointForAttPosLine)
 
-				Dim myResultBlockref As BlockReference = TrAct.GetObject(BaseItem.pBlRefID, OpenMode.ForWrite)
-				For Each excElement As Object In myResultBlockref.AttributeCollection
+				Dim myBaseBlockRef As BlockReference = TrAct.GetObject(BaseItem.pBlRefID, OpenMode.ForWrite)
+				For Each excElement As Object In myBaseBlockRef.AttributeCollection
 					Dim attObjId As ObjectId = CType(excElement, ObjectId)
 					If attObjId.IsValid AndAlso (Not attObjId.IsErased) Then
 						' Get the Attribute Reference...
@@ -620,7 +620,7 @@ Partial Public Class ISHCT_Matten2
 							' move. resetAttributes runs before the shift, so the displacement
 							' applies to whatever position that call leaves.
 							acAttRef.UpgradeOpen()
-							resetAttributes(myResultBlockref, acAttRef, TrAct)
+							resetAttributes(myBaseBlockRef, acAttRef, TrAct)
 
 							acAttRef.TransformBy(Matrix3d.Displacement(PointForAttPosLineVec))
 						End If

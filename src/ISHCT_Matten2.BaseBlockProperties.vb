@@ -53,15 +53,13 @@ Partial Public Class ISHCT_Matten2
         Public Function getAttsFromBlock_ResultBorderLenC(ByRef TrAct As Transaction) As Double
             ' die Werte aus dem BauBlockRef Block auslesen
             Dim BaseBlockRef As BlockReference
-            Dim SubResLenC As Double
 
             BaseBlockRef = TrAct.GetObject(pBlRefID, OpenMode.ForRead)
 
             ' Val reads only up to the first character it cannot parse and never throws. A missing
             ' or empty attribute therefore gives 0, and the Replace lets older values written with
             ' a comma still parse.
-            SubResLenC = Val(ISHAT_getBlockAttValue(TrAct, BaseBlockRef, AttName_RES_LENC).Replace(",", "."))
-            getAttsFromBlock_ResultBorderLenC = SubResLenC
+            getAttsFromBlock_ResultBorderLenC = Val(ISHAT_getBlockAttValue(TrAct, BaseBlockRef, AttName_RES_LENC).Replace(",", "."))
         End Function
 
         Public Function getAttsFromBlock_ResultLengthMax(ByRef TrAct As Transaction) As Double
@@ -158,10 +156,8 @@ Partial Public Class ISHCT_Matten2
         ''' <returns></returns>
         Public ReadOnly Property PntZ0 As Point3d
             Get
-                Dim pnt0 As Point3d
                 ' Only Z is dropped: (10, 20, 35.4) becomes (10, 20, 0).
-                pnt0 = New Point3d(pPnt3D.X, pPnt3D.Y, 0.0)
-                Return pnt0
+                Return New Point3d(pPnt3D.X, pPnt3D.Y, 0.0)
             End Get
         End Property
 
@@ -352,7 +348,7 @@ Partial Public Class ISHCT_Matten2
                     If SourceBlRef.AttributeCollection.Count > 0 Then
                         'Für jedes Attribut
                         For Each ObjIDAttDef In SourceBlRef.AttributeCollection
-                            AttRef = TrAct.GetObject(DirectCast(ObjIDAttDef, ObjectId), OpenMode.ForRead)
+                            AttRef = TrAct.GetObject(ObjIDAttDef, OpenMode.ForRead)
                             'Wert eintragen
                             ISHAT_setBlockAttValue(TrAct, DestBlRef, AttRef.Tag, AttRef.TextString, False, "")
                         Next
@@ -418,8 +414,7 @@ Partial Public Class ISHCT_Matten2
                                 ' Block names are compared without regard to case.
                                 If BaseBlRef.Name.ToUpper() = My.Settings.Matten_BaseBlockProps_Blockname.ToUpper() Then
                                     'den Block in Liste ablegen --- ???? Klonscheiss mit Fehlermeldung ???
-                                    Dim NewVItem As ISHCT_Matten2.myBaseBlockInfo = New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlRef, Nothing)
-                                    tmpItem = NewVItem
+                                    tmpItem = New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlRef, Nothing)
                                 Else
                                     ' Otherwise a destination block is accepted only when the
                                     ' caller asks for it. The base block is then found through the
@@ -446,8 +441,7 @@ Partial Public Class ISHCT_Matten2
                                                 Dim vBaseBlRef As BlockReference = CType(TrAct.GetObject(AcadDoc.Database.GetObjectId(False, BaseBlHandle, 0), OpenMode.ForRead), BlockReference)
                                                 If Not (vBaseBlRef Is Nothing) Then
                                                     If vBaseBlRef.Name.ToUpper() = My.Settings.Matten_BaseBlockProps_Blockname.ToUpper() Then
-                                                        Dim NewVItem As ISHCT_Matten2.myBaseBlockInfo = New ISHCT_Matten2.myBaseBlockInfo(TrAct, vBaseBlRef, Nothing)
-                                                        tmpItem = NewVItem
+                                                        tmpItem = New ISHCT_Matten2.myBaseBlockInfo(TrAct, vBaseBlRef, Nothing)
                                                     End If
                                                 End If
                                             Catch ex As Exception
@@ -479,8 +473,7 @@ Partial Public Class ISHCT_Matten2
                         ' unless it is an accepted destination block.
                         If BaseBlRef.Name.ToUpper() = My.Settings.Matten_BaseBlockProps_Blockname.ToUpper() Then
                             'den Block in Liste ablegen --- ???? Klonscheiss mit Fehlermeldung ???
-                            Dim NewVItem As ISHCT_Matten2.myBaseBlockInfo = New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlRef, Nothing)
-                            tmpItem = NewVItem
+                            tmpItem = New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlRef, Nothing)
                         Else
                             If acceptBahnBlRef Then
                                 ' Bahnblock akzeptieren
@@ -497,8 +490,7 @@ Partial Public Class ISHCT_Matten2
                                         Dim vBaseBlRef As BlockReference = CType(TrAct.GetObject(AcadDoc.Database.GetObjectId(False, BaseBlHandle, 0), OpenMode.ForRead), BlockReference)
                                         If Not (vBaseBlRef Is Nothing) Then
                                             If vBaseBlRef.Name.ToUpper() = My.Settings.Matten_BaseBlockProps_Blockname.ToUpper() Then
-                                                Dim NewVItem As ISHCT_Matten2.myBaseBlockInfo = New ISHCT_Matten2.myBaseBlockInfo(TrAct, vBaseBlRef, Nothing)
-                                                tmpItem = NewVItem
+                                                tmpItem = New ISHCT_Matten2.myBaseBlockInfo(TrAct, vBaseBlRef, Nothing)
                                             End If
                                         End If
                                     Catch ex As Exception
@@ -539,8 +531,7 @@ Partial Public Class ISHCT_Matten2
                         If Not (BaseBlockRef Is Nothing) AndAlso Not (BaseBlockRef.IsAProxy) Then
                             If BaseBlockRef.Name.ToUpper() = My.Settings.Matten_BaseBlockProps_Blockname.ToUpper() Then
                                 ' den Block in Liste ablegen
-                                Dim NewVItem As ISHCT_Matten2.myBaseBlockInfo = New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlockRef, Nothing)
-                                ListBaseItems.Add(NewVItem)
+                                ListBaseItems.Add(New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlockRef, Nothing))
                             End If
                         End If
                     End If
@@ -563,8 +554,7 @@ Partial Public Class ISHCT_Matten2
                             If Not (BaseBlockRef Is Nothing) AndAlso Not (BaseBlockRef.IsAProxy) Then
                                 If BaseBlockRef.Name.ToUpper() = My.Settings.Matten_BaseBlockProps_Blockname.ToUpper() Then
                                     ' den Block in Liste ablegen
-                                    Dim NewVItem As ISHCT_Matten2.myBaseBlockInfo = New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlockRef, Nothing)
-                                    ListBaseItems.Add(NewVItem)
+                                    ListBaseItems.Add(New ISHCT_Matten2.myBaseBlockInfo(TrAct, BaseBlockRef, Nothing))
                                 End If
                             End If
                         End If

@@ -180,8 +180,8 @@ Partial Public Class ISHCT_Matten2
             Dim actEndPnt As Point3d = BaseCurve2D.GetPointAtParameter(BaseCurve2D.EndParam)
             Dim actStableMinLen As New Double
             actStableMinLen = Double.MaxValue
-            Dim actStableMaxLen As New Double
-            actStableMaxLen = Double.MaxValue
+            Dim actStableParam As New Double
+            actStableParam = Double.MaxValue
             Dim ActCuttingEdge As Curve = Nothing
             For Each CuttingEdge As Curve In CuttingEdges2D
                 Dim Colintersec As Point3dCollection = New Point3dCollection
@@ -193,9 +193,8 @@ Partial Public Class ISHCT_Matten2
                             Dim ActLenTracoStart As Double = ModuleMatten.getLengthTracoStart(BaseCurve2D, Pnt)
                             If ActLenTracoStart > MinLen AndAlso ActLenTracoStart < actStableMinLen Then
                                 actStableMinLen = ActLenTracoStart
-                                ' Despite its name, actStableMaxLen holds the curve parameter at
-                                ' the hit, not a length.
-                                actStableMaxLen = BaseCurve2D.GetParameterAtDistance(ActLenTracoStart)
+                                ' The curve parameter at the hit, not a length.
+                                actStableParam = BaseCurve2D.GetParameterAtDistance(ActLenTracoStart)
                                 ActCuttingEdge = CuttingEdge
                                 actEndPnt = Pnt
                             End If
@@ -209,7 +208,7 @@ Partial Public Class ISHCT_Matten2
             If actStableMinLen < Double.MaxValue / 2 Then
                 RetCuttingEdgeLayername = ActCuttingEdge.Layer
                 ' The length from the curve start to the chosen crossing.
-                Dim actStableMaxLenOrignal As Double = CType(BaseCurve2D.GetSplitCurves(New DoubleCollection({actStableMaxLen}))(0), Curve).GetDistanceAtParameter(CType(BaseCurve2D.GetSplitCurves(New DoubleCollection({actStableMaxLen}))(0), Curve).EndParam)
+                Dim actStableMaxLenOrignal As Double = CType(BaseCurve2D.GetSplitCurves(New DoubleCollection({actStableParam}))(0), Curve).GetDistanceAtParameter(CType(BaseCurve2D.GetSplitCurves(New DoubleCollection({actStableParam}))(0), Curve).EndParam)
                 Dim actMaxLen As Double = 0.0
 
                 Try
@@ -236,16 +235,16 @@ Partial Public Class ISHCT_Matten2
                 Dim actMaxLenRevers As Double = 0.0
                 Try
                     If WidthL > 0.0 Then
-                        Dim OffsetRight As Curve = CType(BaseCurve2D.GetOffsetCurves(-WidthL)(0), Curve)
+                        Dim OffsetLeft As Curve = CType(BaseCurve2D.GetOffsetCurves(-WidthL)(0), Curve)
                         Dim Colintersec As Point3dCollection = New Point3dCollection
-                        OffsetRight.IntersectWith(ActCuttingEdge, Intersect.OnBothOperands, Colintersec, IntPtr.Zero, IntPtr.Zero)
+                        OffsetLeft.IntersectWith(ActCuttingEdge, Intersect.OnBothOperands, Colintersec, IntPtr.Zero, IntPtr.Zero)
                         If (Not Colintersec Is Nothing) AndAlso (Colintersec.Count > 0) Then
-                            Dim OriginPnt As Point3d = OffsetRight.StartPoint
+                            Dim OriginPnt As Point3d = OffsetLeft.StartPoint
                             Dim ColPnts As Point3dCollection = New Point3dCollection
                             ColPnts.Add(ISHCT_Math.getNearestPntFromCollection(OriginPnt, Colintersec))
-                            OffsetRight = CType(OffsetRight.GetSplitCurves(ColPnts)(0), Curve)
+                            OffsetLeft = CType(OffsetLeft.GetSplitCurves(ColPnts)(0), Curve)
                         End If
-                        actMaxLenRevers = OffsetRight.GetDistanceAtParameter(OffsetRight.EndParam)
+                        actMaxLenRevers = OffsetLeft.GetDistanceAtParameter(OffsetLeft.EndParam)
                     End If
                 Catch ex As Exception
 

@@ -220,8 +220,8 @@ Partial Public Class ISHCT_Matten2
         Private Const AttName_MinLenBackwards As String = "MINLEN_BACKWARDS"
         Private Const AttName_MaxLenBackwards As String = "MAXLEN_BACKWARDS"
         Private Const AttName_RES_LENC As String = "RESULT_LENC"
-        Private Const AttName_RES_LENSL As String = "RESULT_LENLSL"
-        Private Const AttName_RES_LENLS As String = "RESULT_LENLSS"
+        Private Const AttName_RES_LENLSL As String = "RESULT_LENLSL"
+        Private Const AttName_RES_LENLSS As String = "RESULT_LENLSS"
         Private Const AttName_RES_LENLL As String = "RESULT_LENLL"
         Private Const AttName_RES_LENLR As String = "RESULT_LENLR"
 

@@ -476,8 +476,8 @@ Partial Public Class ISHCT_Matten2
                     If ("_" & getBlRef.Name & "_").Contains("_" & Hex(BaseItem.pBlRefID.Handle.Value) & "_") Then Continue For
 
                     ' ## alle RollLinien in Rollband-Block suchen
-                    Dim TzR As BlockTableRecord = TrAct.GetObject(getBlRef.BlockTableRecord, OpenMode.ForRead)
-                    For Each zRId As ObjectId In TzR
+                    Dim RollBtr As BlockTableRecord = TrAct.GetObject(getBlRef.BlockTableRecord, OpenMode.ForRead)
+                    For Each zRId As ObjectId In RollBtr
                         If zRId.IsValid AndAlso Not zRId.IsErased AndAlso zRId.ObjectClass.DxfName Like "*LINE*" Then
                             Dim zCurve As Curve = TryCast(TrAct.GetObject(zRId, OpenMode.ForRead), Curve) 'as with Line, Arc or Polyline
                             If zCurve IsNot Nothing Then

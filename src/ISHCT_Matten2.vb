@@ -8,7 +8,7 @@ Partial Public Class ISHCT_Matten2
 	Private Const RayMaxLength As Double = 10000.0
 	Private Const ToleranceSegChordHeight As Double = 0.002
 
-	Private Shared pPiHalbe As Double = 1.5707963267948966
+	Private Shared pPiHalbe As Double = Math.PI / 2
 	Private Shared pPlaneXY As Plane = New Plane(Point3d.Origin, Vector3d.ZAxis)
 	Private Shared pBaseBlockBlRefAddedID As ObjectId = ObjectId.Null
 	Private Shared pCenterLine2D_EventHandlerActive As Boolean = False

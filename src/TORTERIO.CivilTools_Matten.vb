@@ -35,12 +35,12 @@ Partial Public Class ISHCT_Matten2
         Dim resPoly As Polyline3d = Nothing
         Dim boVali As Boolean = True
 
-        Dim dbCol As Point3dCollection = ISHAT_AcadFunctions.ISHAT_getCurveSegmentationPoints(Curve, ToleranceSegChordHeight, ToleranceDist)
-        If Not dbCol Is Nothing Then
+        Dim segPnts As Point3dCollection = ISHAT_AcadFunctions.ISHAT_getCurveSegmentationPoints(Curve, ToleranceSegChordHeight, ToleranceDist)
+        If Not segPnts Is Nothing Then
             ' This 3D polyline is temporary. It is added to model space for the projection and
             ' erased afterwards, which also happens when projection fails, because the overload
             ' below catches its own exceptions.
-            Dim pp As Polyline3d = New Polyline3d(Poly3dType.SimplePoly, dbCol, Curve.Closed)
+            Dim pp As Polyline3d = New Polyline3d(Poly3dType.SimplePoly, segPnts, Curve.Closed)
             If Not pp Is Nothing Then
                 ModSp.AppendEntity(pp) : TrAct.AddNewlyCreatedDBObject(pp, True)
                 resPoly = create3DPolyFromSurfaceAndCurve(Surf, pp)
@@ -67,8 +67,7 @@ Partial Public Class ISHCT_Matten2
         Try
             Dim Points3d As Point3dCollection = ISHCT_CivilFunctions.ISHCT_getDgmZ(Surf, Curve)
             If Not Points3d Is Nothing AndAlso Points3d.Count > 1 Then
-                Dim resPoly As New Polyline3d(Poly3dType.SimplePoly, Points3d, False)
-                create3DPolyFromSurfaceAndCurve = resPoly
+                create3DPolyFromSurfaceAndCurve = New Polyline3d(Poly3dType.SimplePoly, Points3d, False)
             End If
         Catch ex As System.Exception
             create3DPolyFromSurfaceAndCurve = Nothing
@@ -329,20 +328,17 @@ Partial Public Class ISHCT_Matten2
                 Try
                     Dim ang As Double = Centerline3D.GetFirstDerivative(pPnt3D).AngleOnPlane(ISHCT_Matten2.pPlaneXY)
                     Dim PntsR As Point3dCollection
-                    Dim polyR As Polyline3d
                     If BaseItem.pOffsetR > 0.0 Then
                         ' Right is the tangent angle minus a quarter turn and left is plus a
                         ' quarter turn. A side is built only for a positive offset. CType throws
                         ' if the surface is not a TinSurface, and the catch then leaves the DK
                         ' sections Nothing.
                         PntsR = ISHCT_Matten2.createCenterline3D_KD(pPnt3D, ang - Math.PI / 2.0, BaseItem.pOffsetR, CType(Surf, TinSurface))
-                        polyR = New Polyline3d(Poly3dType.SimplePoly, PntsR, False)
-                        pCrossSection3DR_DK = polyR
+                        pCrossSection3DR_DK = New Polyline3d(Poly3dType.SimplePoly, PntsR, False)
                     End If
                     If BaseItem.pOffsetL > 0.0 Then
                         Dim PntsL As Point3dCollection = ISHCT_Matten2.createCenterline3D_KD(pPnt3D, ang + Math.PI / 2.0, BaseItem.pOffsetL, CType(Surf, TinSurface))
-                        Dim polyL As New Polyline3d(Poly3dType.SimplePoly, PntsL, False)
-                        pCrossSection3DL_DK = polyL
+                        pCrossSection3DL_DK = New Polyline3d(Poly3dType.SimplePoly, PntsL, False)
                     End If
                 Catch ex As System.Exception
                 End Try

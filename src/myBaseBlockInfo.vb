@@ -83,8 +83,7 @@ Partial Public Class ISHCT_Matten2
 		''' Lifts a plan point to the given elevation: (10, 20) at 5 gives (10, 20, 5).
 		''' </summary>
 		Public Shared Function createBasePoint3d(ByVal inPnt As Point2d, ByVal BaseElevation As Double) As Point3d
-			Dim outPnt3d As Point3d = New Point3d(inPnt.X, inPnt.Y, BaseElevation)
-			Return outPnt3d
+			Return New Point3d(inPnt.X, inPnt.Y, BaseElevation)
 		End Function
 
 #End Region
@@ -101,8 +100,7 @@ Partial Public Class ISHCT_Matten2
 #End Region
 
 		Public Function toPoint2d(ByVal arrLocOnly2d As Boolean) As Point2d
-			Dim locPt2d As Point2d = New Point2d(Me.Location(0), Me.Location(1))
-			Return locPt2d
+			Return New Point2d(Me.Location(0), Me.Location(1))
 		End Function
 
 		''' <summary>
@@ -110,21 +108,18 @@ Partial Public Class ISHCT_Matten2
 		''' throws.
 		''' </summary>
 		Public Function toPoint3d(ByVal arrLocOnly2d As Boolean) As Point3d
-			Dim locPt3d As Point3d = New Point3d(Me.Location(0), Me.Location(1), Me.Location(2))
-			Return locPt3d
+			Return New Point3d(Me.Location(0), Me.Location(1), Me.Location(2))
 		End Function
 
 		Public Function toVector2d(ByVal arrLocOnly2d As Boolean) As Vector2d
-			Dim locVec2d As Vector2d = New Vector2d(Me.Direction(0), Me.Direction(1))
-			Return locVec2d
+			Return New Vector2d(Me.Direction(0), Me.Direction(1))
 		End Function
 
 		''' <summary>
 		''' Direction needs three entries here and two for toVector2d.
 		''' </summary>
 		Public Function toVector3d(ByVal arrLocOnly2d As Boolean) As Vector3d
-			Dim locVec3d As Vector3d = New Vector3d(Me.Direction(0), Me.Direction(1), Me.Direction(2))
-			Return locVec3d
+			Return New Vector3d(Me.Direction(0), Me.Direction(1), Me.Direction(2))
 		End Function
 
 		Public Class myResultInfo

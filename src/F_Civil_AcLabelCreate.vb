@@ -416,8 +416,8 @@ Public Class F_Civil_AcLabelCreate
         Dim InsScale As Scale3d = New Scale3d(1, 1, 1)
         ' The rotation is the tangent angle minus 90 degrees, so the block's X axis stands across
         ' the alignment. A tangent pointing along +X gives a rotation of -π/2.
-        Dim ArcTan_def As Double = AlignmentObj.GetFirstDerivative(InsPnt).AngleOnPlane(New Autodesk.AutoCAD.Geometry.Plane) - (Math.PI / 2)
-        Dim BlRef As BlockReference = ISHAT_insertBlockRef(TrAct, OrtSpace, BlockDefObj, InsPnt, InsScale, ArcTan_def)
+        Dim InsRotation As Double = AlignmentObj.GetFirstDerivative(InsPnt).AngleOnPlane(New Autodesk.AutoCAD.Geometry.Plane) - (Math.PI / 2)
+        Dim BlRef As BlockReference = ISHAT_insertBlockRef(TrAct, OrtSpace, BlockDefObj, InsPnt, InsScale, InsRotation)
 
         ' Each fill step reads its heights again on its own. The difference is therefore written
         ' even when the attributes for height 1 or height 2 are set to "<nicht beschriften>".

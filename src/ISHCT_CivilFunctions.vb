@@ -1182,33 +1182,33 @@ Partial Public Class ISHCT_CivilFunctions
                 Dim QpLinObjs As DBObjectCollection = ISHCT_getQpLinien(TrAct, QpLinGrpObj)
                 If (QpLinObjs IsNot Nothing AndAlso QpLinObjs.Count > 0) Then
                     For Each QpLinie As Autodesk.Civil.DatabaseServices.SampleLine In QpLinObjs
-                        Dim aal_Pnt_Elevation() As Object = {"", "", "", "", "", True}
-                        aal_Pnt_Elevation(0) = QpLinie.Name
-                        aal_Pnt_Elevation(1) = ""
-                        aal_Pnt_Elevation(2) = 0
-                        aal_Pnt_Elevation(3) = 0
-                        aal_Pnt_Elevation(4) = Nothing
-                        aal_Pnt_Elevation(5) = True
+                        Dim QpRowValues() As Object = {"", "", "", "", "", True}
+                        QpRowValues(0) = QpLinie.Name
+                        QpRowValues(1) = ""
+                        QpRowValues(2) = 0
+                        QpRowValues(3) = 0
+                        QpRowValues(4) = Nothing
+                        QpRowValues(5) = True
 
                         Dim QpLin_AeccSampleLine As Autodesk.AECC.Interop.Land.AeccSampleLine = CType(QpLinie.AcadObject, Autodesk.AECC.Interop.Land.AeccSampleLine)
                         Dim QpL_TorteRio_zustand_np_Laengsschnitt_Punkt_sta As Double = QpLin_AeccSampleLine.Station
                         ' Format follows the current culture, so ',' is first turned into '.' and
                         ' then '.' into the wanted separator. Example: 1234.5 with 3 places and
                         ' DecSep ',' gives 1234,500. No thousands grouping is used.
-                        aal_Pnt_Elevation(1) = Format(QpL_TorteRio_zustand_np_Laengsschnitt_Punkt_sta, "0." & StrDup(DecPlacesCoords, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
+                        QpRowValues(1) = Format(QpL_TorteRio_zustand_np_Laengsschnitt_Punkt_sta, "0." & StrDup(DecPlacesCoords, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
 
                         ' The distance along the base curve is the station minus StartingStation:
                         ' station 1125 with a start of 1000 reads the point 125 along. This
                         ' assumes no station equations.
                         Dim AchsPnt As Point3d = AchsObj.BaseCurve.GetPointAtDist(QpL_TorteRio_zustand_np_Laengsschnitt_Punkt_sta - AchsObj.StartingStation)
-                        aal_Pnt_Elevation(2) = Format(AchsPnt.X, "0." & StrDup(DecPlacesCoords, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
-                        aal_Pnt_Elevation(3) = Format(AchsPnt.Y, "0." & StrDup(DecPlacesCoords, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
+                        QpRowValues(2) = Format(AchsPnt.X, "0." & StrDup(DecPlacesCoords, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
+                        QpRowValues(3) = Format(AchsPnt.Y, "0." & StrDup(DecPlacesCoords, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
 
                         If (AchsProfil IsNot Nothing) Then
-                            aal_Pnt_Elevation(4) = Format(AchsProfil.ElevationAt(QpL_TorteRio_zustand_np_Laengsschnitt_Punkt_sta), "0." & StrDup(DecPlacesHeight, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
+                            QpRowValues(4) = Format(AchsProfil.ElevationAt(QpL_TorteRio_zustand_np_Laengsschnitt_Punkt_sta), "0." & StrDup(DecPlacesHeight, "0")).Replace(",", ".").Replace(".", AcadDocDecSep)
                         End If
 
-                        _retNames.Add(Item:=aal_Pnt_Elevation)
+                        _retNames.Add(Item:=QpRowValues)
                     Next
                 End If
             End If

@@ -5,12 +5,12 @@ Public Class F_AN_Civil_M3WithinPoly
         fillStatBar()
 
         ' Namensliste aller Geländemodellnamen aus aktueller Zeichnung holen
-        Dim specShortNameList As List(Of String) = ISHCT_CivilFunctions.ISHCT_getDgmNames(True)
+        Dim dgmNames As List(Of String) = ISHCT_CivilFunctions.ISHCT_getDgmNames(True)
 
         ' Layers and blocks are only read once terrain models exist. Any empty step disables Start
         ' and colours it red.
-        If specShortNameList IsNot Nothing AndAlso specShortNameList.Count > 0 Then
-            COMB_DgmNames.Items.AddRange(specShortNameList.ToArray)
+        If dgmNames IsNot Nothing AndAlso dgmNames.Count > 0 Then
+            COMB_DgmNames.Items.AddRange(dgmNames.ToArray)
             COMB_DgmNames.SelectedIndex = 0
 
             ' Layernamen

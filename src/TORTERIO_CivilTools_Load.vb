@@ -142,10 +142,10 @@ Public Class TORTERIO_CivilTools_Load
         <CommandMethod("ISHCT_AcQpIntPos", CommandFlags.Modal Or CommandFlags.Session Or CommandFlags.NoBlockEditor Or
                       CommandFlags.NoPaperSpace)>
         Public Shared Sub ISHCT_AcQpIntPos()
-            Dim frmAcLabel As F_Civil_AcQpIntPnts = Nothing
+            Dim frmQpIntPos As F_Civil_AcQpIntPnts = Nothing
             Try
-                frmAcLabel = New F_Civil_AcQpIntPnts
-                frmAcLabel.ShowDialog()
+                frmQpIntPos = New F_Civil_AcQpIntPnts
+                frmQpIntPos.ShowDialog()
 
             Catch ex As System.Exception
                 Try
@@ -154,9 +154,9 @@ Public Class TORTERIO_CivilTools_Load
                     MsgBox("Unbekannter Fehler" & vbCrLf & ex.Message, MsgBoxStyle.Critical)
                 End Try
             Finally
-                If frmAcLabel IsNot Nothing Then
-                    If Not frmAcLabel.IsDisposed Then frmAcLabel.Dispose()
-                    frmAcLabel = Nothing
+                If frmQpIntPos IsNot Nothing Then
+                    If Not frmQpIntPos.IsDisposed Then frmQpIntPos.Dispose()
+                    frmQpIntPos = Nothing
                 End If
             End Try
         End Sub
@@ -244,10 +244,10 @@ Public Class TORTERIO_CivilTools_Load
         <CommandMethod("ISHCT_M3WithinPoly", CommandFlags.Modal Or CommandFlags.Session Or CommandFlags.NoBlockEditor Or
                       CommandFlags.NoPaperSpace)>
         Public Shared Sub ISHCT_M3WithinPoly()
-            Dim frmAcLabel As F_AN_Civil_M3WithinPoly = Nothing
+            Dim frmM3WithinPoly As F_AN_Civil_M3WithinPoly = Nothing
             Try
-                frmAcLabel = New F_AN_Civil_M3WithinPoly
-                frmAcLabel.ShowDialog()
+                frmM3WithinPoly = New F_AN_Civil_M3WithinPoly
+                frmM3WithinPoly.ShowDialog()
 
             Catch ex As System.Exception
                 Try
@@ -256,9 +256,9 @@ Public Class TORTERIO_CivilTools_Load
                     MsgBox("Unbekannter Fehler" & vbCrLf & ex.Message, MsgBoxStyle.Critical)
                 End Try
             Finally
-                If frmAcLabel IsNot Nothing Then
-                    If Not frmAcLabel.IsDisposed Then frmAcLabel.Dispose()
-                    frmAcLabel = Nothing
+                If frmM3WithinPoly IsNot Nothing Then
+                    If Not frmM3WithinPoly.IsDisposed Then frmM3WithinPoly.Dispose()
+                    frmM3WithinPoly = Nothing
                 End If
             End Try
         End Sub

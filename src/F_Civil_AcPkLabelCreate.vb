@@ -262,7 +262,7 @@ Public Class F_Civil_AcPkLabelCreate
     ''' <summary>
     ''' This stores the attribute chosen for the section number.
     ''' </summary>
-    Private Sub COMB_AttName_DistOnPoly_SelectedIndexChanged(sender As Object, e As EventArgs) Handles COMB_AttName_QPLineID.SelectedIndexChanged
+    Private Sub COMB_AttName_QPLineID_SelectedIndexChanged(sender As Object, e As EventArgs) Handles COMB_AttName_QPLineID.SelectedIndexChanged
         My.Settings.LastSel_AttQPLineID = COMB_AttName_QPLineID.Text
         My.Settings.Save()
     End Sub
